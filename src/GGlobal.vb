@@ -14,5 +14,12 @@ Module GGlobal
     Public GUII As GGUI
     Public callingExeName As String
 
+    ''' <summary>
+    ''' Message domains of the GUI catalogue that are read outside GDeclaration.EGUIDomain.
+    ''' </summary>
+    Public Enum EMessageFile As Integer
+        _GUIMessage = EGUIDomain.EGUIDSubFolder
+    End Enum
+
 
 End Module

@@ -79,8 +79,8 @@ Friend Class frmError
         txtInfo.Text = txtInfo.Text & "  " & ErrorObject.Info
         cmdViewLog.Visible = LogPath <> "" And GBasicGBGlobal_definst.GB.ExistFile(LogPath, False) <> ""
         cmdDetail.Visible = AllowDetails
-        picAttention.Visible = ErrorObject.Level = GDeclaration.EErrorLevel.Warning
-        picCritical.Visible = ErrorObject.Level = GDeclaration.EErrorLevel.ErrorLevel
+        picAttention.Visible = ErrorObject.Level = GBasic.GDeclaration.EErrorLevel.Warning
+        picCritical.Visible = ErrorObject.Level = GBasic.GDeclaration.EErrorLevel.ErrorLevel
         txtInfo.Visible = ErrorObject.Info <> ""
         lblErrNumber.Visible = ErrorObject.ErrNumber <> 0
         txtDescription.Visible = ErrorObject.System <> ""
