@@ -10,7 +10,7 @@ RUN_DIR="$(pwd)/run"
 mkdir -p "$RUN_DIR"
 
 # Mail: an SMTP server on loopback that writes each message it receives to smtp.log.
-export SMTP_HOST=127.0.0.1 SMTP_PORT=8025 SMTP_LOG="$RUN_DIR/smtp.log"
+export SMTP_HOST=127.0.0.1 SMTP_PORT=${SMTP_PORT:-8025} SMTP_LOG="$RUN_DIR/smtp.log"
 /usr/bin/python3 -m aiosmtpd -n -l $SMTP_HOST:$SMTP_PORT >"$SMTP_LOG" 2>&1 &
 SMTP_PID=$!
 for i in 1 2 3 4 5 6 7 8 9 10; do (exec 3<>/dev/tcp/$SMTP_HOST/$SMTP_PORT) 2>/dev/null && break; sleep 0.5; done
