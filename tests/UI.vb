@@ -16,17 +16,23 @@ Friend Module UI
     End Function
 
     ''' <summary>
-    ''' Runs act on the first visible open form whose name is formName (or any, for ""), from a
+    ''' Runs act on the first visible open form whose name or type name is formName (or any, for ""), from a
     ''' timer of this thread, so that a modal dialog opened next can be driven.
     ''' </summary>
     Public Sub OnShown(ByVal formName As String, ByVal act As Action(Of Form))
         Dim tmr As New Timer With {.Interval = 100}
         AddHandler tmr.Tick, Sub()
                                  For Each f As Form In Application.OpenForms
-                                     If f.Visible AndAlso (formName = "" OrElse f.Name = formName) Then
+                                     If f.Visible AndAlso (formName = "" OrElse f.Name = formName OrElse f.GetType().Name = formName) Then
                                          tmr.Stop()
                                          tmr.Dispose()
-                                         act(f)
+                                         Try
+                                             act(f)
+                                         Catch ex As Exception
+                                             ' The dialog is closed so that the test goes on and fails.
+                                             Console.WriteLine(ex)
+                                             f.Close()
+                                         End Try
                                          Exit Sub
                                      End If
                                  Next
@@ -36,6 +42,11 @@ Friend Module UI
 
     Public Function Ctl(ByVal f As Form, ByVal name As String) As Control
         Return f.Controls.Find(name, True)(0)
+    End Function
+
+    ''' <summary> The text of a message box (Mono's MessageBoxForm keeps it in msgbox_text). </summary>
+    Public Function MsgText(ByVal f As Form) As String
+        Return CStr(f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f))
     End Function
 
     Public Sub Click(ByVal f As Form, ByVal name As String)
