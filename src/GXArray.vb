@@ -1,7 +1,7 @@
 Imports System.Windows.Forms
 ''' <summary>
-''' An array-like wrapper over a DataTable. Value, IsEmpty and SetEmpty reach table row nRow + LoRow
-''' and column nColumn + LoCol. RemoveRowAt and InsertRowAt take raw table positions with no offset.
+''' An array-like wrapper over a DataTable. Value, IsEmpty and SetEmpty reach table row nRow - LoRow
+''' and column nColumn - LoCol. RemoveRowAt and InsertRowAt take raw table positions with no offset.
 ''' </summary>
 Public Class GXArray
 
@@ -93,22 +93,22 @@ Public Class GXArray
 
     Default Public Property Value(ByVal nRow As Integer, ByVal nColumn As Integer) As Object
         Get
-            Return X.Rows.Item(nRow + LoRow).Item(nColumn + LoCol)
+            Return X.Rows.Item(nRow - LoRow).Item(nColumn - LoCol)
         End Get
         Set(ByVal Value As Object)
             ' Nothing is stored as "" rather than DBNull, so IsEmpty returns False for it. Use
             ' SetEmpty to make a cell empty.
             If Value Is Nothing Then Value = ""
-            X.Rows.Item(nRow + LoRow).Item(nColumn + LoCol) = Value
+            X.Rows.Item(nRow - LoRow).Item(nColumn - LoCol) = Value
         End Set
     End Property
 
     Public Function IsEmpty(ByVal nRow As Integer, ByVal nColumn As Integer) As Boolean
-        Return IsDBNull(X.Rows.Item(nRow + LoRow).Item(nColumn + LoCol))
+        Return IsDBNull(X.Rows.Item(nRow - LoRow).Item(nColumn - LoCol))
     End Function
 
     Public Sub SetEmpty(ByVal nRow As Integer, ByVal nColumn As Integer)
-        X.Rows.Item(nRow + LoRow).Item(nColumn + LoCol) = DBNull.Value
+        X.Rows.Item(nRow - LoRow).Item(nColumn - LoCol) = DBNull.Value
     End Sub
 
     Public Sub RemoveRowAt(ByVal index As Integer)
