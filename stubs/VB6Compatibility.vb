@@ -4,11 +4,15 @@ Namespace Microsoft.VisualBasic.Compatibility.VB6
     Public Module Support
         ''' <summary>
         ''' Formats like VB6: a string style of "@" placeholders fills them from the right, or from
-        ''' the left after "!", with spaces for missing characters; any other style goes to
-        ''' Strings.Format.
+        ''' the left after "!", with spaces for missing characters. Any other style formats a
+        ''' number, or a text that reads as one, through Strings.Format; other text is kept as it is.
         ''' </summary>
         Public Function Format(ByVal Expression As Object, Optional ByVal Style As String = "") As String
             If Style Is Nothing OrElse Not Style.Contains("@") Then
+                If TypeOf Expression Is String Then
+                    If Not IsNumeric(Expression) Then Return CStr(Expression)
+                    Expression = CDbl(Expression)
+                End If
                 Return Strings.Format(Expression, Style)
             End If
             Dim s As String = CStr(Expression)
