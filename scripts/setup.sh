@@ -9,9 +9,11 @@ export MONO_IOMAP=all
 RUN_DIR="$(pwd)/run"
 mkdir -p "$RUN_DIR"
 
-# Mail: an SMTP server on loopback that writes each message it receives to smtp.log.
-export SMTP_HOST=127.0.0.1 SMTP_PORT=${SMTP_PORT:-8025} SMTP_LOG="$RUN_DIR/smtp.log"
-/usr/bin/python3 -m aiosmtpd -n -l $SMTP_HOST:$SMTP_PORT >"$SMTP_LOG" 2>&1 &
+# Mail: an SMTP server on loopback that stores each message it receives in the maildir
+# SMTP_MAILDIR, its envelope sender and recipients in the headers X-MailFrom and X-RcptTo.
+export SMTP_HOST=127.0.0.1 SMTP_PORT=${SMTP_PORT:-8025} SMTP_LOG="$RUN_DIR/smtp.log" SMTP_MAILDIR="$RUN_DIR/mail"
+rm -rf "$SMTP_MAILDIR"
+/usr/bin/python3 -m aiosmtpd -n -l $SMTP_HOST:$SMTP_PORT -c aiosmtpd.handlers.Mailbox "$SMTP_MAILDIR" >"$SMTP_LOG" 2>&1 &
 SMTP_PID=$!
 for i in 1 2 3 4 5 6 7 8 9 10; do (exec 3<>/dev/tcp/$SMTP_HOST/$SMTP_PORT) 2>/dev/null && break; sleep 0.5; done
 
@@ -31,5 +33,8 @@ db.commit()
 PY
 printf '[GUITest]\nDriver=SQLite3\nDatabase=%s\n' "$RUN_DIR/guitest.db" >"$RUN_DIR/odbc.ini"
 export ODBCINI="$RUN_DIR/odbc.ini"
+
+# Windows programs the library starts by name (CALC.EXE, Write.exe) are stand-ins in stubs/.
+export PATH="$(pwd)/stubs:$PATH"
 
 trap 'kill $SMTP_PID 2>/dev/null' EXIT

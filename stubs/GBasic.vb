@@ -99,27 +99,56 @@ Namespace GBasic
         End Property
     End Class
 
+    ''' <summary>
+    ''' Windows of this X display, through Debian's xdotool. A window handle is the X window id.
+    ''' </summary>
     Public Class GFSystem
         Public ReadOnly SysSpecialFolder As New GSysSpecialFolder
 
+        ''' <summary> The first window whose caption (and class, when given) is the whole text, else 0. </summary>
         Public Function FindWindowByName(ByVal className As String, ByVal caption As String) As Integer
-            Return 0
+            Dim args As String = "search --all --name " & Whole(caption)
+            If Not String.IsNullOrEmpty(className) Then args &= " --class " & Whole(className)
+            Dim ids() As String = Xdotool(args).Split(New Char() {ControlChars.Lf}, StringSplitOptions.RemoveEmptyEntries)
+            If ids.Length = 0 Then Return 0
+            Return CInt(ids(0))
         End Function
 
         Public Sub SetFocusWindow(ByVal h As Integer)
+            Xdotool("windowraise " & h & " windowfocus " & h)
         End Sub
 
+        ''' <summary> Closes the window's program (its X client). </summary>
         Public Sub CloseWindow(ByVal h As Integer)
+            Xdotool("windowkill " & h)
         End Sub
+
+        ' A quoted regular expression that matches the whole text only.
+        Private Shared Function Whole(ByVal text As String) As String
+            Return """^" & System.Text.RegularExpressions.Regex.Replace(text, "[\\.\[\](){}*+?|^$]", "\$0") & "$"""
+        End Function
+
+        Private Shared Function Xdotool(ByVal args As String) As String
+            Dim psi As New ProcessStartInfo("xdotool", args) With {.UseShellExecute = False, .RedirectStandardOutput = True}
+            Using p As Process = Process.Start(psi)
+                Dim output As String = p.StandardOutput.ReadToEnd()
+                p.WaitForExit()
+                Return output
+            End Using
+        End Function
     End Class
 
+    ''' <summary>
+    ''' This user's folders: the desktop, and the programs menu folder of the freedesktop menus
+    ''' (~/.local/share/applications).
+    ''' </summary>
     Public Class GSysSpecialFolder
         Public Function GetDesktopDirectoryCommon(ByVal create As Boolean) As String
             Return Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory)
         End Function
 
         Public Function GetProgramsCommon(ByVal create As Boolean) As String
-            Return Environment.GetFolderPath(Environment.SpecialFolder.Programs)
+            Return Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), "applications")
         End Function
     End Class
 
