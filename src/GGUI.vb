@@ -434,7 +434,9 @@ Public Class GGUI
         With Printer
             ' An empty or Nothing name keeps the default printer.
             If Not String.IsNullOrEmpty(PrinterName) Then
-                .PrinterName = PrinterName
+                ' Mono throws here for a printer it does not know, after taking the name; the
+                ' print below then fails and says so.
+                Try : .PrinterName = PrinterName : Catch : End Try
             End If
             .DefaultPageSettings.Landscape = bLandscape
         End With
@@ -467,6 +469,8 @@ Public Class GGUI
                 End If
 
                 Try
+                    ' Mono prints nowhere, and raises no error, on a printer it does not know.
+                    If Not .PrinterSettings.IsValid Then Throw New InvalidPrinterException(.PrinterSettings)
                     .Print()
                 Catch ex As Exception
                     MsgBox(GGlobal.GUII.Translator.GetGlobalMessage(GDeclaration.EGGUIDglobalMessages.EGUPrintingFailed) & vbCrLf & vbCrLf & ex.Message, MsgBoxStyle.Critical Or MsgBoxStyle.Question Or MsgBoxStyle.SystemModal)
