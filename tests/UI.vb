@@ -16,14 +16,14 @@ Friend Module UI
     End Function
 
     ''' <summary>
-    ''' Runs act on the first visible open form whose name is formName (or any, for ""), from a
-    ''' timer of this thread, so that a modal dialog opened next can be driven.
+    ''' Runs act on the first visible open form whose name or type name is formName (or any, for
+    ''' ""), from a timer of this thread, so that a modal dialog opened next can be driven.
     ''' </summary>
     Public Sub OnShown(ByVal formName As String, ByVal act As Action(Of Form))
         Dim tmr As New Timer With {.Interval = 100}
         AddHandler tmr.Tick, Sub()
                                  For Each f As Form In Application.OpenForms
-                                     If f.Visible AndAlso (formName = "" OrElse f.Name = formName) Then
+                                     If f.Visible AndAlso (formName = "" OrElse f.Name = formName OrElse f.GetType().Name = formName) Then
                                          tmr.Stop()
                                          tmr.Dispose()
                                          act(f)
