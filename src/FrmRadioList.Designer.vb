@@ -32,7 +32,6 @@ Partial Class FrmRadioList
         Me.pnlChoices.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
             Or System.Windows.Forms.AnchorStyles.Left) _
             Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.pnlChoices.AutoScroll = True
         Me.pnlChoices.FlowDirection = System.Windows.Forms.FlowDirection.TopDown
         Me.pnlChoices.Location = New System.Drawing.Point(12, 12)
         Me.pnlChoices.Name = "pnlChoices"

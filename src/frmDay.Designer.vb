@@ -22,21 +22,22 @@ Partial Class frmDay
     'Do not modify it using the code editor.
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
-        Me.calDay = New System.Windows.Forms.MonthCalendar()
+        Me.dtpDay = New System.Windows.Forms.DateTimePicker()
         Me.cmdOK = New System.Windows.Forms.Button()
         Me.cmdCancel = New System.Windows.Forms.Button()
         Me.SuspendLayout()
         '
-        'calDay
+        'dtpDay
         '
-        Me.calDay.Location = New System.Drawing.Point(12, 12)
-        Me.calDay.MaxSelectionCount = 1
-        Me.calDay.Name = "calDay"
-        Me.calDay.TabIndex = 0
+        Me.dtpDay.Format = System.Windows.Forms.DateTimePickerFormat.Short
+        Me.dtpDay.Location = New System.Drawing.Point(12, 12)
+        Me.dtpDay.Name = "dtpDay"
+        Me.dtpDay.Size = New System.Drawing.Size(228, 23)
+        Me.dtpDay.TabIndex = 0
         '
         'cmdOK
         '
-        Me.cmdOK.Location = New System.Drawing.Point(70, 186)
+        Me.cmdOK.Location = New System.Drawing.Point(70, 46)
         Me.cmdOK.Name = "cmdOK"
         Me.cmdOK.Size = New System.Drawing.Size(80, 27)
         Me.cmdOK.TabIndex = 1
@@ -46,7 +47,7 @@ Partial Class frmDay
         'cmdCancel
         '
         Me.cmdCancel.DialogResult = System.Windows.Forms.DialogResult.Cancel
-        Me.cmdCancel.Location = New System.Drawing.Point(160, 186)
+        Me.cmdCancel.Location = New System.Drawing.Point(160, 46)
         Me.cmdCancel.Name = "cmdCancel"
         Me.cmdCancel.Size = New System.Drawing.Size(80, 27)
         Me.cmdCancel.TabIndex = 2
@@ -59,8 +60,8 @@ Partial Class frmDay
         Me.AutoScaleDimensions = New System.Drawing.SizeF(7.0!, 16.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.CancelButton = Me.cmdCancel
-        Me.ClientSize = New System.Drawing.Size(254, 225)
-        Me.Controls.Add(Me.calDay)
+        Me.ClientSize = New System.Drawing.Size(254, 85)
+        Me.Controls.Add(Me.dtpDay)
         Me.Controls.Add(Me.cmdOK)
         Me.Controls.Add(Me.cmdCancel)
         Me.Font = New System.Drawing.Font("Tahoma", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
@@ -74,7 +75,7 @@ Partial Class frmDay
         Me.ResumeLayout(False)
 
     End Sub
-    Public WithEvents calDay As System.Windows.Forms.MonthCalendar
+    Public WithEvents dtpDay As System.Windows.Forms.DateTimePicker
     Public WithEvents cmdOK As System.Windows.Forms.Button
     Public WithEvents cmdCancel As System.Windows.Forms.Button
 End Class

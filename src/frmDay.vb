@@ -21,17 +21,17 @@ Friend Class frmDay
         Me.Text = GGlobal.GlobMMessage.FindMessage(21, ELabel.ETitle)
         cmdOK.Text = GGlobal.GUII.Translator.GetGlobalMessage(GDeclaration.EGGUIDglobalMessages.EGUOK)
         cmdCancel.Text = GGlobal.GUII.Translator.GetGlobalMessage(GDeclaration.EGGUIDglobalMessages.EGUCancel)
-        ' The calendar offers only the days from StartDate to EndDate.
-        calDay.MinDate = StartDate.Value
-        calDay.MaxDate = EndDate.Value
+        ' Only the days from StartDate to EndDate can be chosen.
+        dtpDay.MinDate = StartDate.Value
+        dtpDay.MaxDate = EndDate.Value
         If DayDate.Value >= StartDate.Value And DayDate.Value <= EndDate.Value Then
-            calDay.SetDate(DayDate.Value)
+            dtpDay.Value = DayDate.Value
         End If
         Canceled.Value = True
     End Sub
 
     Private Sub cmdOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdOK.Click
-        DayDate.Value = calDay.SelectionStart.Date
+        DayDate.Value = dtpDay.Value.Date
         Canceled.Value = False
         Me.Close()
     End Sub

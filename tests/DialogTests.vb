@@ -186,9 +186,9 @@ Public Class DialogTests
         Dim canceled As New GBBoolean
         Dim bounds As String = ""
         OnShown("frmDay", Sub(f)
-                              Dim cal As MonthCalendar = DirectCast(Ctl(f, "calDay"), MonthCalendar)
-                              bounds = cal.MinDate.ToString("yyyyMMdd") & "-" & cal.MaxDate.ToString("yyyyMMdd") & "-" & cal.SelectionStart.ToString("yyyyMMdd")
-                              cal.SetDate(#6/20/2024#)
+                              Dim dtp As DateTimePicker = DirectCast(Ctl(f, "dtpDay"), DateTimePicker)
+                              bounds = dtp.MinDate.ToString("yyyyMMdd") & "-" & dtp.MaxDate.ToString("yyyyMMdd") & "-" & dtp.Value.ToString("yyyyMMdd")
+                              dtp.Value = #6/20/2024#
                               Click(f, "cmdOK")
                           End Sub)
         GU.ShowDay(At(#6/1/2024#), At(#6/30/2024#), day, canceled)
