@@ -272,8 +272,19 @@ Namespace GBasic
         Public [Type] As EDBDriverType
         Public SQLDatabase As String = ""
 
+        ''' <summary>
+        ''' Reads the DSN's Driver and Database from the ODBC settings (the file ODBCINI names, else
+        ''' ~/.odbc.ini). A driver whose name holds "SQL Server" makes it dbSQLServer.
+        ''' </summary>
         Public Shared Function GetDSN(ByVal name As String) As GDsn
-            Return New GDsn
+            Dim dsn As New GDsn, ini As New GConfig, driver As String = ""
+            Dim file As String = Environment.GetEnvironmentVariable("ODBCINI")
+            If String.IsNullOrEmpty(file) Then file = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), ".odbc.ini")
+            ini.Init(file)
+            ini.ReadString(name, "Driver", "", driver, False)
+            ini.ReadString(name, "Database", "", dsn.SQLDatabase, False)
+            If driver.IndexOf("SQL Server", StringComparison.OrdinalIgnoreCase) >= 0 Then dsn.Type = EDBDriverType.dbSQLServer
+            Return dsn
         End Function
     End Class
 
