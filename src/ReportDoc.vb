@@ -59,6 +59,7 @@ Public Class GReportDoc
             End If
 
             SetMargins()
+            SetGraphTitle()
             insertFormulas()
             InsertSelectionFormula()
             InsertSortfield()
@@ -537,7 +538,7 @@ Public Class GReportDoc
                 key = resultat.IndexOf("{ts '")
             Loop
         End If
-        key = source.IndexOf("{d '")
+        key = resultat.IndexOf("{d '")
         If key > 0 Then
             Do While key > 0
                 Dim tmp() As String = resultat.Substring(key, (resultat.IndexOf("}"c, key + 1)) - key).Split("'"c)
@@ -625,10 +626,11 @@ Public Class GReportDoc
 
                     ' The text before the first '=', trimmed, is the formula name and the text
                     ' after it is the formula text. "Title = 'X'" gives name "Title" and text "
-                    ' 'X'". A value without '=' makes Remove(-1) throw.
+                    ' 'X'". A value without '=' is the whole text of the main report's formula at
+                    ' position index.
                     Dim ff As String = Value
                     Dim fv As String = Value.Substring(Value.IndexOf("="c) + 1)
-                    ff = ff.Remove(ff.IndexOf("="c))
+                    If ff.IndexOf("="c) >= 0 Then ff = ff.Remove(ff.IndexOf("="c))
                     ff = ff.Trim()
                     Dim tmpFormulae As Formula = Nothing
                     If ReportName = String.Empty Then
