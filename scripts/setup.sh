@@ -37,4 +37,4 @@ export ODBCINI="$RUN_DIR/odbc.ini"
 # Windows programs the library starts by name (CALC.EXE, Write.exe) are stand-ins in stubs/.
 export PATH="$(pwd)/stubs:$PATH"
 
-trap 'kill $SMTP_PID 2>/dev/null' EXIT
+trap 'kill $SMTP_PID 2>/dev/null || true' EXIT
