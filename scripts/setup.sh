@@ -1,7 +1,7 @@
 #!/usr/bin/env bash
 # Installs what GUI needs on this machine (Debian packages), starts the local services its jobs
 # talk to and sets the environment its runs use. Sourced by test.sh and example.sh.
-PKGS="mono-complete xvfb unixodbc libsqliteodbc cups printer-driver-cups-pdf python3-aiosmtpd xdotool x11-apps"
+PKGS="mono-complete xvfb unixodbc libsqliteodbc cups printer-driver-cups-pdf python3-aiosmtpd xdotool x11-apps poppler-utils"
 if ! dpkg -s $PKGS >/dev/null 2>&1; then
   apt-get update -qq && DEBIAN_FRONTEND=noninteractive apt-get install -y -qq $PKGS >/dev/null
 fi

@@ -47,7 +47,8 @@ Public Class ReportTests
     End Sub
 
     Private Shared Function MailLogHas(ByVal text As String) As Boolean
-        Return WaitFor(Function() File.ReadAllText(Environment.GetEnvironmentVariable("SMTP_LOG")).Contains(text))
+        Dim box As String = Path.Combine(Environment.GetEnvironmentVariable("SMTP_MAILDIR"), "new")
+        Return WaitFor(Function() Directory.Exists(box) AndAlso Directory.GetFiles(box).Any(Function(f) File.ReadAllText(f).Contains(text)))
     End Function
 
     ''' <summary> The toolbar item of the viewer form f, also one in a drop-down. </summary>
