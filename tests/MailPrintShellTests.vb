@@ -16,22 +16,11 @@ Public Class MailPrintShellTests
         Directory.CreateDirectory(Tmp)
     End Sub
 
-    ''' <summary> Runs the message loop until cond holds or 15 s pass. </summary>
-    Private Shared Function WaitFor(ByVal cond As Func(Of Boolean)) As Boolean
-        Dim limit As Date = Now.AddSeconds(15)
-        While Not cond()
-            If Now > limit Then Return False
-            Application.DoEvents()
-            Threading.Thread.Sleep(100)
-        End While
-        Return True
-    End Function
-
-    ''' <summary> Answers the next message box, keeping its text (Mono's MessageBoxForm holds it in msgbox_text). </summary>
+    ''' <summary> Answers the next message box, keeping its text. </summary>
     Private Shared Sub AnswerNextMsgBox(ByVal answer As DialogResult)
         MsgBoxText = Nothing
         OnShown("MessageBoxForm", Sub(f)
-                                      MsgBoxText = CStr(f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f))
+                                      MsgBoxText = MsgText(f)
                                       f.DialogResult = answer
                                   End Sub)
     End Sub

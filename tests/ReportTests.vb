@@ -19,15 +19,6 @@ Public Class ReportTests
         File.Delete(out)
     End Function
 
-    ''' <summary> Waits up to 30 s for cond. </summary>
-    Private Shared Function WaitFor(ByVal cond As Func(Of Boolean)) As Boolean
-        For i As Integer = 1 To 60
-            If cond() Then Return True
-            Threading.Thread.Sleep(500)
-        Next
-        Return cond()
-    End Function
-
     ''' <summary> The PDFs printed to ~/PDF in the last minutes whose text holds text. </summary>
     Private Shared Function Printed(ByVal text As String) As Integer
         If Not Directory.Exists(PdfDir) Then Return 0
@@ -46,7 +37,7 @@ Public Class ReportTests
         rd.MSMail_Subject = subject
     End Sub
 
-    Private Shared Function MailLogHas(ByVal text As String) As Boolean
+    Private Shared Function MailboxHas(ByVal text As String) As Boolean
         Dim box As String = Path.Combine(Environment.GetEnvironmentVariable("SMTP_MAILDIR"), "new")
         Return WaitFor(Function() Directory.Exists(box) AndAlso Directory.GetFiles(box).Any(Function(f) File.ReadAllText(f).Contains(text)))
     End Function
@@ -122,8 +113,8 @@ Public Class ReportTests
         SetMail(rd, attachment, "Report by mail")
         rd.Destination = GReportViewer.DestinationEnum.ToMail
         rd.Action = 1
-        Assert.True(MailLogHas("Report by mail"))
-        Assert.True(MailLogHas("filename=sales-mail.pdf"))
+        Assert.True(MailboxHas("Report by mail"))
+        Assert.True(MailboxHas("filename=sales-mail.pdf"))
         Assert.False(File.Exists(attachment))
     End Sub
 
@@ -192,7 +183,7 @@ Public Class ReportTests
         Assert.Contains("Report: " & title, text)
         Assert.Contains("Parameter Customer = Smith", text)
         Assert.Contains("Selection: {Article.Code} = ""A1""", text)
-        Assert.True(MailLogHas("Report from the viewer"))
+        Assert.True(MailboxHas("Report from the viewer"))
         Assert.False(File.Exists(attachment))
         Assert.True(WaitFor(Function() Printed("Report: " & title) = 2))
     End Sub

@@ -40,6 +40,17 @@ Friend Module UI
         tmr.Start()
     End Sub
 
+    ''' <summary> Runs the message loop until cond holds or 30 s pass. </summary>
+    Public Function WaitFor(ByVal cond As Func(Of Boolean)) As Boolean
+        Dim limit As Date = Now.AddSeconds(30)
+        While Not cond()
+            If Now > limit Then Return False
+            Application.DoEvents()
+            Threading.Thread.Sleep(100)
+        End While
+        Return True
+    End Function
+
     Public Function Ctl(ByVal f As Form, ByVal name As String) As Control
         Return f.Controls.Find(name, True)(0)
     End Function
