@@ -362,7 +362,10 @@ Public Class DialogTests
         Assert.Equal(dir, GGUI.ShowFolders("Pick", dir))
 
         Dim name As String = pic
-        OnShown("", Sub(f) f.AcceptButton.PerformClick())
+        OnShown("", Sub(f)
+                        LetThumbnailsFinish()
+                        f.AcceptButton.PerformClick()
+                    End Sub)
         Assert.True(GGUI.PicBrowser(name))
         Assert.Equal(pic, name)
     End Sub

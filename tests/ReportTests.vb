@@ -164,6 +164,7 @@ Public Class ReportTests
                     OnCaption("Print", Sub(d) d.Controls.OfType(Of Button)().First(Function(b) b.Text = "OK").PerformClick())
                     Item(f, "ToolStripMenuItemPrintSettings").PerformClick()
                     OnCaption("Save As", Sub(d)
+                                             LetThumbnailsFinish()
                                              d.Controls.OfType(Of ComboBox)().First(Function(c) c.Text = title & ".pdf").Text = exported
                                              d.Controls.OfType(Of Button)().First(Function(b) b.Text = "Save").PerformClick()
                                          End Sub)

@@ -51,6 +51,15 @@ Friend Module UI
         Return True
     End Function
 
+    ''' <summary>
+    ''' Mono's file dialogs make picture thumbnails on a thread that waits on this one, and a click before
+    ''' they are made deadlocks: they are let finish first.
+    ''' </summary>
+    Public Sub LetThumbnailsFinish()
+        Dim made As Date = Now.AddSeconds(1)
+        WaitFor(Function() Now > made)
+    End Sub
+
     Public Function Ctl(ByVal f As Form, ByVal name As String) As Control
         Return f.Controls.Find(name, True)(0)
     End Function
