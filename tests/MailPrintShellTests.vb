@@ -9,7 +9,6 @@ Imports GUI
 ''' </summary>
 Public Class MailPrintShellTests
     Private Shared ReadOnly Tmp As String = Path.Combine(Path.GetTempPath(), "guitest-" & Guid.NewGuid().ToString("N"))
-    Private Shared ReadOnly PdfDir As String = Path.Combine(Environment.GetEnvironmentVariable("HOME"), "PDF")
     Private Shared MsgBoxText As String
 
     Shared Sub New()
@@ -37,10 +36,6 @@ Public Class MailPrintShellTests
     End Function
 
 #Region "Mail"
-    Private Shared Function Mails() As String()
-        Return Directory.GetFiles(Path.Combine(Environment.GetEnvironmentVariable("SMTP_MAILDIR"), "new"))
-    End Function
-
     Private Shared Function Mail(ByVal attachments As String, ByVal toList As String, Optional ByVal port As Integer = 0) As MSMailParam
         If port = 0 Then port = CInt(Environment.GetEnvironmentVariable("SMTP_PORT"))
         Return New MSMailParam(Environment.GetEnvironmentVariable("SMTP_HOST"), port, toList, "Subject " & Guid.NewGuid().ToString(), "Body", attachments,

@@ -5,7 +5,6 @@ Imports CrystalDecisions.CrystalReports.Engine
 ''' <summary> GReportDoc, GReportViewer and frmReportViewer on the report definition Sales.rpt. </summary>
 Public Class ReportTests
     Private Shared ReadOnly Data As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "Sales.rpt"))
-    Private Shared ReadOnly PdfDir As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "PDF")
 
     ''' <summary> Loads Sales.rpt into rd, applies setup, runs Action to a file and returns its text. </summary>
     Private Shared Function Render(ByVal rd As GReportDoc, ByVal setup As Action(Of GReportDoc)) As String
@@ -38,8 +37,7 @@ Public Class ReportTests
     End Sub
 
     Private Shared Function MailboxHas(ByVal text As String) As Boolean
-        Dim box As String = Path.Combine(Environment.GetEnvironmentVariable("SMTP_MAILDIR"), "new")
-        Return WaitFor(Function() Directory.Exists(box) AndAlso Directory.GetFiles(box).Any(Function(f) File.ReadAllText(f).Contains(text)))
+        Return WaitFor(Function() Mails().Any(Function(f) File.ReadAllText(f).Contains(text)))
     End Function
 
     ''' <summary> The toolbar item of the viewer form f, also one in a drop-down. </summary>
@@ -47,24 +45,6 @@ Public Class ReportTests
         Dim items As ToolStripItemCollection = DirectCast(Ctl(f, "ToolStrip1"), ToolStrip).Items
         Return If(items(name), items.OfType(Of ToolStripDropDownItem)().Select(Function(d) d.DropDownItems(name)).First(Function(i) i IsNot Nothing))
     End Function
-
-    ''' <summary>
-    ''' Like OnShown, for Mono's print and file dialogs, which have a caption but no name. The act
-    ''' waits a tick after the dialog shows: a file dialog closed while it still draws thumbnails hangs.
-    ''' </summary>
-    Private Shared Sub OnCaption(ByVal caption As String, ByVal act As Action(Of Form))
-        Dim tmr As New Timer With {.Interval = 500}, ticks As Integer = 0
-        AddHandler tmr.Tick,
-            Sub()
-                Dim f As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(o) o.Visible AndAlso o.Text = caption)
-                If f Is Nothing Then Exit Sub
-                ticks += 1
-                If ticks < 2 Then Exit Sub
-                tmr.Dispose()
-                act(f)
-            End Sub
-        tmr.Start()
-    End Sub
 
     <Fact>
     Public Sub Action_ToFile_writes_the_report_with_every_setting()
@@ -161,13 +141,13 @@ Public Class ReportTests
                     Item(f, "ToolStripButtonSearchText").PerformClick()
                     seen.Add(page() & " " & box.SelectedText)
                     Item(f, "ToolStripMenuItemPrint").PerformClick()
-                    OnCaption("Print", Sub(d) d.Controls.OfType(Of Button)().First(Function(b) b.Text = "OK").PerformClick())
+                    OnShown("Print", Sub(d) d.Controls.OfType(Of Button)().First(Function(b) b.Text = "OK").PerformClick())
                     Item(f, "ToolStripMenuItemPrintSettings").PerformClick()
-                    OnCaption("Save As", Sub(d)
-                                             LetThumbnailsFinish()
-                                             d.Controls.OfType(Of ComboBox)().First(Function(c) c.Text = title & ".pdf").Text = exported
-                                             d.Controls.OfType(Of Button)().First(Function(b) b.Text = "Save").PerformClick()
-                                         End Sub)
+                    OnShown("Save As", Sub(d)
+                                           LetThumbnailsFinish()
+                                           d.Controls.OfType(Of ComboBox)().First(Function(c) c.Text = title & ".pdf").Text = exported
+                                           d.Controls.OfType(Of Button)().First(Function(b) b.Text = "Save").PerformClick()
+                                       End Sub)
                     Item(f, "ToolStripButtonExport").PerformClick()
                     OnShown("frmMailMessage", Sub(d) Click(d, "cmdOK"))
                     Item(f, "ToolStripButtonMail").PerformClick()

@@ -16,14 +16,14 @@ Friend Module UI
     End Function
 
     ''' <summary>
-    ''' Runs act on the first visible open form whose name or type name is formName (or any, for ""), from a
-    ''' timer of this thread, so that a modal dialog opened next can be driven.
+    ''' Runs act on the first visible open form whose name, type name or caption is formName (or any, for
+    ''' ""), from a timer of this thread, so that a modal dialog opened next can be driven.
     ''' </summary>
     Public Sub OnShown(ByVal formName As String, ByVal act As Action(Of Form))
         Dim tmr As New Timer With {.Interval = 100}
         AddHandler tmr.Tick, Sub()
                                  For Each f As Form In Application.OpenForms
-                                     If f.Visible AndAlso (formName = "" OrElse f.Name = formName OrElse f.GetType().Name = formName) Then
+                                     If f.Visible AndAlso (formName = "" OrElse f.Name = formName OrElse f.GetType().Name = formName OrElse f.Text = formName) Then
                                          tmr.Stop()
                                          tmr.Dispose()
                                          Try
@@ -39,6 +39,16 @@ Friend Module UI
                              End Sub
         tmr.Start()
     End Sub
+
+    ''' <summary> Where the PDF printer writes its jobs. </summary>
+    Public ReadOnly PdfDir As String = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "PDF")
+
+    ''' <summary> The files of the messages the local SMTP server has received. </summary>
+    Public Function Mails() As String()
+        Dim box As String = IO.Path.Combine(Environment.GetEnvironmentVariable("SMTP_MAILDIR"), "new")
+        If Not IO.Directory.Exists(box) Then Return New String() {}
+        Return IO.Directory.GetFiles(box)
+    End Function
 
     ''' <summary> Runs the message loop until cond holds or 30 s pass. </summary>
     Public Function WaitFor(ByVal cond As Func(Of Boolean)) As Boolean
