@@ -22,6 +22,8 @@ pgrep -x cupsd >/dev/null || cupsd
 for i in 1 2 3 4 5 6 7 8 9 10; do lpstat -r >/dev/null 2>&1 && break; sleep 1; done
 lpstat -p PDF >/dev/null 2>&1 || lpadmin -p PDF -v cups-pdf:/ -E -m lsb/usr/cups-pdf/CUPS-PDF_opt.ppd 2>/dev/null
 lpoptions -d PDF >/dev/null
+# cups-pdf makes its output folder only with its first job; the tests list it before that.
+mkdir -p "$HOME/PDF"
 
 # ODBC: a SQLite file with a small table, named by the DSN GUITest.
 /usr/bin/python3 - "$RUN_DIR/guitest.db" <<'PY'

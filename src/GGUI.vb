@@ -462,6 +462,8 @@ Public Class GGUI
 
             With PrintDocText
                 .PrinterSettings = Printer
+                ' The document takes the printer's page settings, landscape included.
+                .DefaultPageSettings = Printer.DefaultPageSettings
                 If bShowStatus = False Then
                     ' StandardPrintController prints without the progress dialog that
                     ' PrintDocument shows by default.
@@ -489,10 +491,14 @@ Public Class GGUI
     Private Shared Sub PrintDocText_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs) Handles PrintDocText.PrintPage
         Dim nLineFilled As Integer = 0
         Dim nCharFilled As Integer = 0
-        ' Top and bottom margins are equal and there is no side margin: 1000 / 25.4 ≈ 39.4 page
-        ' units. In the printer's default hundredths of an inch that is 10 mm, and the height
-        ' loses twice that.
-        Dim bound As New RectangleF(0.0F, CSng(1000 / 25.4), e.PageBounds.Width - 0.0F, e.PageBounds.Height - CSng(2000 / 25.4))
+        ' The page is measured in points, from the paper's size in hundredths of an inch turned for
+        ' landscape: Mono's printing Graphics draws in points whatever its PageUnit, and its
+        ' PageBounds stay portrait. Top and bottom margins are equal and there is no side margin:
+        ' 720 / 25.4 points is 10 mm, and the height loses twice that.
+        e.Graphics.PageUnit = GraphicsUnit.Point
+        Dim page As New SizeF(e.PageSettings.PaperSize.Width * 0.72F, e.PageSettings.PaperSize.Height * 0.72F)
+        If e.PageSettings.Landscape Then page = New SizeF(page.Height, page.Width)
+        Dim bound As New RectangleF(0.0F, CSng(720 / 25.4), page.Width - 0.0F, page.Height - CSng(1440 / 25.4))
 
         ' The measure uses the same bounds and StringFormat as DrawString, so nCharFilled is
         ' exactly the number of characters that land on this page.

@@ -124,27 +124,31 @@ Public Class MailPrintShellTests
 #End Region
 
 #Region "Printing"
-    ''' <summary> The page count of the next PDF the printer writes that is not in before. </summary>
-    Private Shared Function PrintedPages(ByVal before As String()) As Integer
+    ''' <summary> The MediaBox of the next PDF the printer writes that is not in before, then its text. </summary>
+    Private Shared Function Printed(ByVal before As String()) As String
         Dim latin1 As Text.Encoding = Text.Encoding.GetEncoding(28591), pdf As String = Nothing
         Assert.True(WaitFor(Function()
                                 pdf = Directory.GetFiles(PdfDir).Except(before).FirstOrDefault()
                                 Return pdf IsNot Nothing AndAlso File.ReadAllText(pdf, latin1).TrimEnd().EndsWith("%%EOF")
                             End Function))
-        Return Regex.Matches(File.ReadAllText(pdf, latin1), "/Type\s*/Page[^s]").Count
+        Return Regex.Match(File.ReadAllText(pdf, latin1), "/MediaBox\s*\[[^]]*\]").Value & vbLf & PdfText(pdf)
     End Function
 
     <Fact>
-    Public Sub PrintText_prints_a_long_text_on_several_pages_of_the_default_or_a_named_printer()
+    Public Sub PrintText_prints_every_line_once_on_the_default_or_a_named_printer_in_portrait_or_landscape()
         Dim text As String = String.Join(vbCrLf, Enumerable.Range(1, 150).Select(Function(i) "Line " & i))
         Dim font As New Font(FontFamily.GenericMonospace, 12)
-        Dim before As String() = Directory.GetFiles(PdfDir)
-        Assert.True(GGUI.PrintText(text, font))
-        Assert.True(PrintedPages(before) >= 3)
-
-        before = Directory.GetFiles(PdfDir)
-        GGUI.PrintText(text, font, New Drawing.Printing.PrinterSettings With {.PrinterName = "PDF"})
-        Assert.True(PrintedPages(before) >= 3)
+        ' Prints, checks that every line arrived once and in order, and gives the page's MediaBox.
+        Dim printedBox As Func(Of Action, String) = Function(print)
+                                                        Dim before As String() = Directory.GetFiles(PdfDir)
+                                                        print()
+                                                        Dim pdf As String = Printed(before)
+                                                        Assert.Equal(text.Replace(vbCrLf, " "), String.Join(" ", Regex.Matches(pdf, "Line \d+").Cast(Of Match)().Select(Function(m) m.Value)))
+                                                        Return pdf.Substring(0, pdf.IndexOf(vbLf))
+                                                    End Function
+        Assert.Equal("/MediaBox [0 0 595 841]", printedBox(Sub() Assert.True(GGUI.PrintText(text, font))))
+        Assert.Equal("/MediaBox [0 0 841 595]", printedBox(Sub() GGUI.PrintText(text, font, "PDF", True)))
+        Assert.Equal("/MediaBox [0 0 595 841]", printedBox(Sub() GGUI.PrintText(text, font, New Drawing.Printing.PrinterSettings With {.PrinterName = "PDF"})))
     End Sub
 
     <Fact>

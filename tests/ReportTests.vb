@@ -24,9 +24,7 @@ Public Class ReportTests
         Return Directory.GetFiles(PdfDir, "*.pdf").Count(
             Function(pdf)
                 If File.GetLastWriteTime(pdf) < Date.Now.AddMinutes(-5) Then Return False
-                Using p As Process = Process.Start(New ProcessStartInfo("pdftotext", """" & pdf & """ -") With {.UseShellExecute = False, .RedirectStandardOutput = True})
-                    Return p.StandardOutput.ReadToEnd().Contains(text)
-                End Using
+                Return PdfText(pdf).Contains(text)
             End Function)
     End Function
 

@@ -43,6 +43,13 @@ Friend Module UI
     ''' <summary> Where the PDF printer writes its jobs. </summary>
     Public ReadOnly PdfDir As String = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "PDF")
 
+    ''' <summary> The text of a PDF the printer wrote, as pdftotext reads it. </summary>
+    Public Function PdfText(ByVal pdf As String) As String
+        Using p As Process = Process.Start(New ProcessStartInfo("pdftotext", """" & pdf & """ -") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+            Return p.StandardOutput.ReadToEnd()
+        End Using
+    End Function
+
     ''' <summary> The files of the messages the local SMTP server has received. </summary>
     Public Function Mails() As String()
         Dim box As String = IO.Path.Combine(Environment.GetEnvironmentVariable("SMTP_MAILDIR"), "new")
