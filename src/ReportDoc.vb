@@ -520,14 +520,14 @@ Public Class GReportDoc
 
     ''' <summary>
     ''' Replaces "{ts '...'}" and "{d '...'}" markers with the Access date literal from GBDate.
-    ''' Splitting the marker text on the apostrophe puts the literal in element 1. A marker at
-    ''' position 0 is not converted, because the check is key &gt; 0.
+    ''' Splitting the marker text on the apostrophe puts the literal in element 1. A marker whose
+    ''' date does not parse stays as it is, and the search goes on after it.
     ''' </summary>
     Private Function CleanDateFormat(ByVal source As String) As String
         Dim resultat As String = source
         Dim key As Integer = source.IndexOf("{ts '")
-        If key > 0 Then
-            Do While key > 0
+        If key >= 0 Then
+            Do While key >= 0
                 Dim tmp() As String = resultat.Substring(key, (resultat.IndexOf("}"c, key + 1)) - key).Split("'"c)
                 If tmp.Length > 1 Then
                     Dim dt As Date
@@ -535,12 +535,12 @@ Public Class GReportDoc
                         resultat = resultat.Substring(0, key) & (New GBasic.GBDate(dt)).DateTimeVBtoSQL(GBasic.GDeclaration.EDBDriverType.dbAccess) & resultat.Substring(resultat.IndexOf("}"c, key + 1) + 1)
                     End If
                 End If
-                key = resultat.IndexOf("{ts '")
+                key = resultat.IndexOf("{ts '", key + 1)
             Loop
         End If
         key = resultat.IndexOf("{d '")
-        If key > 0 Then
-            Do While key > 0
+        If key >= 0 Then
+            Do While key >= 0
                 Dim tmp() As String = resultat.Substring(key, (resultat.IndexOf("}"c, key + 1)) - key).Split("'"c)
                 If tmp.Length > 1 Then
                     Dim dt As Date
@@ -548,7 +548,7 @@ Public Class GReportDoc
                         resultat = resultat.Substring(0, key) & (New GBasic.GBDate(dt)).DateVBtoSQL(GBasic.GDeclaration.EDBDriverType.dbAccess) & resultat.Substring(resultat.IndexOf("}"c, key + 1) + 1)
                     End If
                 End If
-                key = resultat.IndexOf("{d '")
+                key = resultat.IndexOf("{d '", key + 1)
             Loop
         End If
 

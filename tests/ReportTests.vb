@@ -248,6 +248,13 @@ Public Class ReportTests
     End Sub
 
     <Fact>
+    Public Sub SelectionFormula_converts_a_leading_marker_and_leaves_one_whose_date_does_not_parse()
+        Dim text As String = Render(New GReportDoc,
+            Sub(r) r.SelectionFormula = "{ts '2024-03-01'} <= {Move.When} and {Move.When} <> {d '2024-02-30'} and {Move.When} < {d '2024-04-01'}")
+        Assert.Contains("Selection: #03/01/2024 00:00:00# <= {Move.When} and {Move.When} <> {d ""2024-02-30""} and {Move.When} < #04/01/2024#" & Environment.NewLine, text)
+    End Sub
+
+    <Fact>
     Public Sub SortFields_fill_record_slots_after_group_sorts_and_skip_formulas()
         Dim text As String = Render(New GReportDoc,
             Sub(r)
