@@ -244,7 +244,7 @@ Public Class GShortcut
 
     ''' <summary>
     ''' Always returns True. Results of the folder deletions and of each icon deletion are
-    ''' ignored. The Picture folder must exist, or GetFiles throws.
+    ''' ignored. The Picture folder ships beside the library; without it GetFiles throws.
     ''' </summary>
     Public Shared Function DeleteAllShortcuts() As Boolean
         Dim Folder = Path.Combine(UpgradeSupport.GBasicGBGlobal_definst.GB.FSystem.SysSpecialFolder.GetDesktopDirectoryCommon(False), UpgradeSupport.GGPLApplication_definst.GetProductName)

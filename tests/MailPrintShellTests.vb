@@ -179,17 +179,16 @@ Public Class MailPrintShellTests
     ''' Installs the named program files (GuiKTReader under GLocalPath, the others in the program's
     ''' folder), runs CreateAllShortcuts and reads the desktop's shortcuts (path under the product
     ''' folder, text), whose icons must exist and which the programs folder must hold too; then
-    ''' DeleteAllShortcuts must remove both folders. The program files, and the Picture folder
-    ''' when made here, are removed.
+    ''' DeleteAllShortcuts must remove both folders. The program files, and the icons written to
+    ''' the library's Picture folder, are removed.
     ''' </summary>
     Private Shared Function ShortcutsMade(ByVal ParamArray exeNames As String()) As Dictionary(Of String, String)
         Dim gb As GBasic.GGBasic = GBasic.GGBasic.GB, product As String = New GPLApplication.GGPLApplication().GetProductName
         Dim desktop As String = Path.Combine(gb.FSystem.SysSpecialFolder.GetDesktopDirectoryCommon(False), product)
         Dim programs As String = Path.Combine(gb.FSystem.SysSpecialFolder.GetProgramsCommon(False), product)
         Dim exes As String() = exeNames.Select(Function(n) If(n = "GuiKTReader", Path.Combine(gb.GLocalPath, n, n), Path.Combine(GBasic.GGBasic.GetExePath(), n)) & ".exe").ToArray()
-        Dim picture As String = Path.Combine(gb.G7Path, "Picture"), hadPicture As Boolean = Directory.Exists(picture)
+        Dim picture As String = Path.Combine(gb.G7Path, "Picture"), icons As String() = Directory.GetFiles(picture)
         GU()
-        Directory.CreateDirectory(picture)
         Try
             For Each exe As String In exes
                 Directory.CreateDirectory(Path.GetDirectoryName(exe))
@@ -209,7 +208,9 @@ Public Class MailPrintShellTests
             For Each exe As String In exes
                 File.Delete(exe)
             Next
-            If Not hadPicture Then Directory.Delete(picture, True)
+            For Each icon As String In Directory.GetFiles(picture).Except(icons)
+                File.Delete(icon)
+            Next
         End Try
     End Function
 
