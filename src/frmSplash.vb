@@ -77,8 +77,8 @@ Partial Friend Class frmSplash
         ' own line.
         If ProductName.IndexOf(" '") > 0 Then
             ProductName = ProductName.Replace(" '", vbCrLf & "'")
-            Me.lblProductName.Text = ProductName
         End If
+        Me.lblProductName.Text = ProductName
         Dim AutoSize As Size = Me.lblProductName.Size
 
         Me.lblProductName.AutoSize = False

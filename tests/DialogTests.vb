@@ -230,6 +230,7 @@ Public Class DialogTests
         GU.ShowSplash(GPLApplication.ApplicationEnum.Sale)
         Dim splash As Form = Application.OpenForms("frmSplash")
         Assert.True(splash.Visible)
+        Assert.Equal(GPLApplication.GetApplicationName(GPLApplication.ApplicationEnum.Sale), Ctl(splash, "lblProductName").Text)
         Assert.StartsWith("Version ", Ctl(splash, "lblVersion").Text)
         Assert.Equal(GPLApplication.GetProtectionLaw(), Ctl(splash, "lblCopyright").Text)
         GU.UnloadSplash()
