@@ -3,12 +3,17 @@ Option Explicit On
 
 Public Class GExclusiveCheckList
 
+    ' True while MakeExclusive unchecks the other items: the ItemCheck each of those unchecks
+    ' raises again is let through.
+    Private bUnchecking As Boolean
+
     ''' <summary>
     ''' For an ItemCheck handler: checking an item unchecks all the others, and unchecking the
     ''' checked item is refused, so once an item is checked one always stays checked.
     ''' </summary>
     Public Sub MakeExclusive(ByRef LstBox As CheckedListBox, ByVal eventArgs As System.Windows.Forms.ItemCheckEventArgs)
         Dim I As Short
+        If bUnchecking Then Exit Sub
 
         'Teste si c'est la dernière case cochée
         If eventArgs.Index < LstBox.Items.Count Then
@@ -19,12 +24,14 @@ Public Class GExclusiveCheckList
                 Exit Sub
             End If
 
+            bUnchecking = True
             For I = 0 To LstBox.Items.Count - 1
                 'Décoche les autres cases
                 If I <> eventArgs.Index And LstBox.GetItemChecked(I) Then
                     LstBox.SetItemChecked(I, False)
                 End If
             Next I
+            bUnchecking = False
         End If
     End Sub
 

@@ -160,21 +160,8 @@ Public Class HelperTests
         Dim l As New CheckedListBox, m As New CheckedListBox
         l.Items.AddRange({"a", "b", "c"})
         m.Items.AddRange({"a", "b"})
-        ' As a form's ItemCheck handler does, the unchecks that MakeExclusive makes itself are
-        ' let through.
-        Dim busy As Boolean
-        AddHandler l.ItemCheck, Sub(s, e)
-                                    If busy Then Exit Sub
-                                    busy = True
-                                    x.MakeExclusive(l, e)
-                                    busy = False
-                                End Sub
-        AddHandler m.ItemCheck, Sub(s, e)
-                                    If busy Then Exit Sub
-                                    busy = True
-                                    x.MakeExclusiveNotMandatory(m, e)
-                                    busy = False
-                                End Sub
+        AddHandler l.ItemCheck, Sub(s, e) x.MakeExclusive(l, e)
+        AddHandler m.ItemCheck, Sub(s, e) x.MakeExclusiveNotMandatory(m, e)
         Assert.Equal(-1S, x.FindSelectedItem(l))
         l.SetItemChecked(0, True)
         l.SetItemChecked(2, True)
