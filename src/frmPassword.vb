@@ -22,6 +22,8 @@ Friend Class frmPassword
         Pass = P
         ShowLogin = pShowLogin
         AllowChange = pAllowChange
+        ' The catalogue's texts are set before the caller's title, which replaces its caption.
+        Call LoadMessage()
         If Title <> "" Then
             Me.Text = Title
         End If
@@ -70,7 +72,6 @@ Friend Class frmPassword
         ' Hidden before ResizeFrame so the first layout uses the short frame height.
         fraChangePassword.Visible = False
         txtLogin.Text = Pass.Login
-        Call LoadMessage()
         Call ResizeFrame()
         fraChangePassword.BackColor = SystemColors.Control
         fraLogin.BackColor = SystemColors.Control

@@ -276,12 +276,15 @@ Public Class DialogTests
     <Fact>
     Public Sub GPassword_gives_login_and_password_on_OK()
         Dim p As New GPassword With {.Login = "old"}
+        Dim caption As String = Nothing
         OnShown("frmPassword", Sub(f)
+                                   caption = f.Text
                                    Ctl(f, "txtLogin").Text = "anna"
                                    Ctl(f, "mskPassword").Text = "secret"
                                    Click(f, "cmdOK")
                                End Sub)
-        Assert.Equal(DialogResult.OK, p.Show(True, False))
+        Assert.Equal(DialogResult.OK, p.Show(True, False, "Sign in to Sales"))
+        Assert.Equal("Sign in to Sales", caption)
         Assert.False(p.canceled)
         Assert.Equal("anna", p.Login)
         Assert.Equal("secret", p.Password)
@@ -290,8 +293,9 @@ Public Class DialogTests
     <Fact>
     Public Sub GPassword_refuses_a_change_whose_two_new_passwords_differ()
         Dim p As New GPassword With {.Login = "anna"}
-        Dim refused As String = ""
+        Dim refused As String = "", caption As String = Nothing
         OnShown("frmPassword", Sub(f)
+                                   caption = f.Text
                                    Click(f, "cmdChange")
                                    Ctl(f, "mskPassword").Text = "secret"
                                    Ctl(f, "mskNew1").Text = "one"
@@ -305,6 +309,7 @@ Public Class DialogTests
                                    Click(f, "cmdCancel")
                                End Sub)
         Assert.Equal(DialogResult.Cancel, p.Show(True, True))
+        Assert.Equal("Password", caption)
         Assert.Equal("Invalid password|The two new passwords are not the same.", refused)
         Assert.True(p.canceled)
         Assert.True(p.Changed)
