@@ -1,11 +1,15 @@
 #!/usr/bin/env bash
 # Installs what GUI needs on this machine (Debian packages), starts the local services its jobs
 # talk to and sets the environment its runs use. Sourced by test.sh and example.sh.
-PKGS="mono-complete xvfb unixodbc libsqliteodbc cups printer-driver-cups-pdf python3-aiosmtpd xdotool x11-apps poppler-utils"
+PKGS="mono-complete xvfb unixodbc libsqliteodbc cups printer-driver-cups-pdf python3-aiosmtpd xdotool x11-apps poppler-utils fonts-wine fontconfig"
 if ! dpkg -s $PKGS >/dev/null 2>&1; then
   apt-get update -qq && DEBIAN_FRONTEND=noninteractive apt-get install -y -qq $PKGS >/dev/null
 fi
 export MONO_IOMAP=all
+# The forms are drawn for Tahoma; fonts-wine ships one that fontconfig does not see by default.
+mkdir -p "$HOME/.local/share/fonts"
+ln -sf /usr/share/wine/fonts/tahoma.ttf /usr/share/wine/fonts/tahomabd.ttf "$HOME/.local/share/fonts/"
+fc-cache -f "$HOME/.local/share/fonts" >/dev/null
 RUN_DIR="$(pwd)/run"
 mkdir -p "$RUN_DIR"
 

@@ -61,8 +61,9 @@ Public Class DialogTests
     Public Sub AskPeriod_gives_the_two_dates_and_refuses_an_end_before_the_start()
         Dim d1 As GBDate = At(#1/1/2020#), d2 As GBDate = At(#1/1/2020#)
         Dim canceled As New GBBoolean
-        Dim okReversed As Boolean = True
+        Dim okReversed As Boolean = True, labelsClear As Boolean
         OnShown("frmPeriod", Sub(f)
+                                 labelsClear = Ctl(f, "lblDate1").Right <= Ctl(f, "mskDate1").Left AndAlso Ctl(f, "lblDate2").Right <= Ctl(f, "mskDate2").Left
                                  Ctl(f, "mskDate1").Text = At(#3/9/2024#).DateFormatString()
                                  Ctl(f, "mskDate2").Text = At(#3/2/2024#).DateFormatString()
                                  okReversed = Ctl(f, "cmdOK").Enabled
@@ -71,6 +72,7 @@ Public Class DialogTests
                                  Click(f, "cmdOK")
                              End Sub)
         GU.AskPeriod(d1, d2, At(#1/1/2024#), At(#12/31/2024#), canceled, "")
+        Assert.True(labelsClear)
         Assert.False(okReversed)
         Assert.False(canceled.Value)
         Assert.Equal(#3/2/2024#, d1.Value)
@@ -111,8 +113,9 @@ Public Class DialogTests
         Dim p As New AskItemsParams With {.List = New List(Of String) From {"Apple", "Banana", "Cherry"}, .AllowEmptyLine = True,
             .DefaultSelectedItems = New List(Of String) From {"Cherry"}, .ShowFilter = True, .SelectionMode = SelectionMode.MultiSimple}
         Dim shown As New List(Of String)
-        Dim selected As New List(Of Object)
+        Dim selected As New List(Of Object), buttonsShown As Boolean
         OnShown("frmItemList", Sub(f)
+                                   buttonsShown = Ctl(f, "Panel1").Height >= Ctl(f, "cmdOK").Bottom
                                    Dim lst As ListBox = DirectCast(Ctl(f, "myListBox"), ListBox)
                                    selected.AddRange(lst.SelectedItems.Cast(Of Object))
                                    Ctl(f, "txtFilter").Text = " AN "
@@ -122,6 +125,7 @@ Public Class DialogTests
                                    Click(f, "cmdOK")
                                End Sub)
         Dim result As Object() = GU.AskItems(p)
+        Assert.True(buttonsShown)
         Assert.Equal({"Cherry"}, selected.ToArray())
         Assert.Equal({"", "Banana"}, shown.ToArray())
         Assert.Equal(New Object() {Nothing, "Banana"}, result)

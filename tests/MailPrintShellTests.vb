@@ -83,10 +83,11 @@ Public Class MailPrintShellTests
         Dim p As New MSMailParam With {.MSMail_ToList = "to@example.test", .MSMail_ccList = "cc@example.test", .MSMail_bccList = "bcc@example.test",
                                        .MSMail_AttachmentName = "/tmp/a.pdf", .MSMail_Subject = "Report", .MSMail_Message = "Hello"}
         Dim frm As New frmMailMessage With {.MailParam = p, .mode = frmMailMessage.EmsgMode.ESingle}
-        Dim shown As String = Nothing, sendStates As New List(Of Boolean)
+        Dim shown As String = Nothing, sendStates As New List(Of Boolean), sendFont As String = Nothing
         OnShown("frmMailMessage", Sub(f)
                                       shown = String.Join("|", {"txtFrom", "txtTo", "txtCC", "txtBCC", "txtAttachment", "txtSubject", "txtBody"}.Select(Function(n) Ctl(f, n).Text))
                                       Dim send As Control = Ctl(f, "cmdOK")
+                                      sendFont = send.Font.Name
                                       sendStates.Add(send.Enabled)
                                       Ctl(f, "txtFrom").Text = "me@example.test"
                                       sendStates.Add(send.Enabled)
@@ -104,6 +105,8 @@ Public Class MailPrintShellTests
         Assert.Equal(DialogResult.OK, frm.ShowDialog())
         Assert.Equal("|to@example.test|cc@example.test|bcc@example.test|/tmp/a.pdf|Report|Hello", shown)
         Assert.Equal({False, True, False, False, True}, sendStates)
+        ' The forms are drawn for Tahoma; a wider font leaves the 19-pixel buttons without a caption.
+        Assert.Equal("Tahoma", sendFont)
         Assert.Equal({"me@example.test", "to@example.test", "", "bcc@example.test", "/tmp/a.pdf", "Edited", "Hello"},
                      {p.MSMail_From, p.MSMail_ToList, p.MSMail_ccList, p.MSMail_bccList, p.MSMail_AttachmentName, p.MSMail_Subject, p.MSMail_Message})
     End Sub
@@ -161,14 +164,17 @@ Public Class MailPrintShellTests
 
     <Fact>
     Public Sub ShowPrintList_Print_returns_ToPrinter_with_the_chosen_index()
-        Dim destination As GReportViewer.DestinationEnum, item As String = Nothing, printEnabled As Boolean
+        Dim destination As GReportViewer.DestinationEnum, item As String = Nothing, printEnabled As Boolean, icon As Bitmap = Nothing
         OnShown("frmPrintList", Sub(f)
                                     DirectCast(Ctl(f, "lstChoices"), ListBox).SelectedIndex = 1
                                     printEnabled = Ctl(f, "cmdPrint").Enabled
+                                    icon = DirectCast(DirectCast(Ctl(f, "cmdPrint"), Button).Image, Bitmap)
                                     Click(f, "cmdPrint")
                                 End Sub)
         GU.ShowPrintList({"Sales", "Stock", "Cash"}, destination, item)
         Assert.True(printEnabled)
+        ' The image-only button's placeholder is drawn: its frame differs from its inside.
+        Assert.NotEqual(icon.GetPixel(0, 0), icon.GetPixel(8, 8))
         Assert.Equal(GReportViewer.DestinationEnum.ToPrinter, destination)
         Assert.Equal("1", item)
     End Sub
