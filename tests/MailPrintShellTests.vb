@@ -127,14 +127,15 @@ Public Class MailPrintShellTests
 #End Region
 
 #Region "Printing"
-    ''' <summary> The MediaBox of the next PDF the printer writes that is not in before, then its text. </summary>
-    Private Shared Function Printed(ByVal before As String()) As String
+    ''' <summary> The MediaBox of the next PDF the printer writes that is not in before; its text goes to content. </summary>
+    Private Shared Function Printed(ByVal before As String(), ByRef content As String) As String
         Dim latin1 As Text.Encoding = Text.Encoding.GetEncoding(28591), pdf As String = Nothing
         Assert.True(WaitFor(Function()
                                 pdf = Directory.GetFiles(PdfDir).Except(before).FirstOrDefault()
                                 Return pdf IsNot Nothing AndAlso File.ReadAllText(pdf, latin1).TrimEnd().EndsWith("%%EOF")
                             End Function))
-        Return Regex.Match(File.ReadAllText(pdf, latin1), "/MediaBox\s*\[[^]]*\]").Value & vbLf & PdfText(pdf)
+        content = PdfText(pdf)
+        Return Regex.Match(File.ReadAllText(pdf, latin1), "/MediaBox\s*\[[^]]*\]").Value
     End Function
 
     <Fact>
@@ -145,9 +146,9 @@ Public Class MailPrintShellTests
         Dim printedBox As Func(Of Action, String) = Function(print)
                                                         Dim before As String() = Directory.GetFiles(PdfDir)
                                                         print()
-                                                        Dim pdf As String = Printed(before)
-                                                        Assert.Equal(text.Replace(vbCrLf, " "), String.Join(" ", Regex.Matches(pdf, "Line \d+").Cast(Of Match)().Select(Function(m) m.Value)))
-                                                        Return pdf.Substring(0, pdf.IndexOf(vbLf))
+                                                        Dim printedText As String = Nothing, box As String = Printed(before, printedText)
+                                                        Assert.Equal(text.Replace(vbCrLf, " "), String.Join(" ", Regex.Matches(printedText, "Line \d+").Cast(Of Match)().Select(Function(m) m.Value)))
+                                                        Return box
                                                     End Function
         Assert.Equal("/MediaBox [0 0 595 841]", printedBox(Sub() Assert.True(GGUI.PrintText(text, font))))
         Assert.Equal("/MediaBox [0 0 841 595]", printedBox(Sub() GGUI.PrintText(text, font, "PDF", True)))
