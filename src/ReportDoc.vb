@@ -121,13 +121,15 @@ Public Class GReportDoc
     End Property
 
     Private Sub connectReport()
-        Dim connector As ReportConnector
+        Dim connector As ReportConnector = Nothing
 
         If Connectors.Count = 0 Then
             If CurrentConnexion Is Nothing Then Return ' no connection : abort
             connector = CurrentConnexion
-        Else
-            connector = Connectors.Item(MAINREPORT)
+        ElseIf Not Connectors.TryGetValue(MAINREPORT, connector) Then
+            ' Only subreports have a connection: the main report's tables keep their own.
+            connectSubreportwithConnectors(Nothing)
+            Return
         End If
 
         Dim cryConnectionInfo As New CrystalDecisions.Shared.ConnectionInfo
@@ -221,7 +223,7 @@ Public Class GReportDoc
                     Dim cryreportobjectssubreport As CrystalDecisions.CrystalReports.Engine.SubreportObject = CType(cryreportobject, CrystalDecisions.CrystalReports.Engine.SubreportObject)
                     ' A subreport with its own connector gets only the four login values. The
                     ' connector's Type is not applied here. Other subreports use the main report's
-                    ' connection.
+                    ' connection, or keep their own when the main report has none.
                     Dim subConnectionInfo As CrystalDecisions.Shared.ConnectionInfo
                     If Connectors.ContainsKey(cryreportobjectssubreport.SubreportName.ToLower) Then
                         subConnectionInfo = New CrystalDecisions.Shared.ConnectionInfo
@@ -232,6 +234,7 @@ Public Class GReportDoc
                         subConnectionInfo.UserID = connector.UserId
                         connector = Nothing
                     Else
+                        If cryConnectionInfo Is Nothing Then Continue For
                         subConnectionInfo = cryConnectionInfo
                     End If
                     Dim subreportdocument As CrystalDecisions.CrystalReports.Engine.ReportDocument = cryreportobjectssubreport.OpenSubreport(cryreportobjectssubreport.SubreportName)
@@ -468,7 +471,7 @@ Public Class GReportDoc
         ' The previous document is not disposed here; Action disposes it before calling Reset.
         doc = New CrystalDecisions.CrystalReports.Engine.ReportDocument
         Parameters = New Dictionary(Of Int16, String)
-        CurrentConnexion = New ReportConnector()
+        CurrentConnexion = Nothing
         Connectors = New Dictionary(Of String, ReportConnector)()
         ReportName = String.Empty
         _ReportTitle = String.Empty
@@ -759,6 +762,13 @@ Public Class GReportDoc
                             End If
                         End If
                     Next
+                End If
+            Next
+            ' A formula, "@Name" as both table and field, takes the slot the same way.
+            For Each ffd As CrystalDecisions.CrystalReports.Engine.FormulaFieldDefinition In doc.DataDefinition.FormulaFields
+                If "@" & ffd.Name = _SortField.field AndAlso doc.DataDefinition.SortFields.Count > Index AndAlso doc.DataDefinition.SortFields(Index).SortType = CrystalDecisions.Shared.SortFieldType.RecordSortField Then
+                    doc.DataDefinition.SortFields(Index).Field = ffd
+                    doc.DataDefinition.SortFields(Index).SortDirection = If(_SortField.ascend, CrystalDecisions.Shared.SortDirection.AscendingOrder, CrystalDecisions.Shared.SortDirection.DescendingOrder)
                 End If
             Next
 

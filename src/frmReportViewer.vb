@@ -320,6 +320,8 @@ Friend Class frmReportViewer
 
         ' Add any initialization after the InitializeComponent() call.
         AddHandler Application.ThreadException, AddressOf CrystalReport_UIThreadException
+        ' The handler goes with the form.
+        AddHandler Me.Disposed, Sub() RemoveHandler Application.ThreadException, AddressOf CrystalReport_UIThreadException
 
     End Sub
 

@@ -157,6 +157,12 @@ Public Class ReportTests
         rd.Action = 1
         Assert.Null(err)
         Assert.Equal({"1 / 2", "2 / 2", "1 / 2", "2 / 2", "1 / 2", "2 / 2", "20", "15", "2 / 2 Table Orders"}, seen)
+        ' The closed viewer leaves the program's UI exceptions to the program's own handler.
+        Dim handled As Boolean, handler As Threading.ThreadExceptionEventHandler = Sub(s, e) handled = True
+        AddHandler Application.ThreadException, handler
+        Application.OnThreadException(New Exception("after the viewer"))
+        RemoveHandler Application.ThreadException, handler
+        Assert.True(handled)
         Dim text As String = File.ReadAllText(exported)
         File.Delete(exported)
         Assert.Contains("Report: " & title, text)
@@ -204,6 +210,14 @@ Public Class ReportTests
             ' A SQL Server DSN gives its database; the second and third values are user and password.
             Dim text As String = Render(rd, Sub(r) r.Connect = "DSN=Sales;UID=rep;PWD=pw")
             Assert.Contains("Table Article: server Sales, database SalesDb, user rep, type SQL", text)
+            Assert.Contains("  Table Orders: server Sales, database SalesDb, user rep, type SQL", text)
+            ' Tables with no connection set, in the main report or a subreport, keep their own logon.
+            Assert.Contains("  Table Orders: no logon", Render(rd, Sub(r) r.ReportTitle = "None"))
+            text = Render(rd, Sub(r)
+                                  r.SubreportToChange = "Orders"
+                                  r.Connect = "DSN=Sales;UID=rep;PWD=pw"
+                              End Sub)
+            Assert.Contains("Table Article: no logon", text)
             Assert.Contains("  Table Orders: server Sales, database SalesDb, user rep, type SQL", text)
             Dim cases As New Dictionary(Of String, Action(Of GReportDoc)) From {
                 {"server Sales, database SalesDb, user rep, type MDB", Sub(r) r.Password = "x"},
@@ -255,7 +269,7 @@ Public Class ReportTests
     End Sub
 
     <Fact>
-    Public Sub SortFields_fill_record_slots_after_group_sorts_and_skip_formulas()
+    Public Sub SortFields_fill_record_slots_after_group_sorts_with_fields_and_formulas()
         Dim text As String = Render(New GReportDoc,
             Sub(r)
                 r.SortFields(0) = "{Article.Price}"
@@ -263,7 +277,7 @@ Public Class ReportTests
             End Sub)
         Assert.Contains("Group sort {Article.Label} ascending" & Environment.NewLine &
                         "Record sort {Article.Price} ascending" & Environment.NewLine &
-                        "Record sort {Stock.Qty} descending", text)
+                        "Record sort {@Total} descending", text)
     End Sub
 
     <Fact>
