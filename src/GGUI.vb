@@ -320,21 +320,21 @@ Public Class GGUI
     End Function
 
     Public Function IsYearFieldValid(ByVal Field As String) As Boolean
-        If Field <> "" Then
-            ' This range is inclusive. Empty text returns False. Text that CShort cannot convert
-            ' throws instead of returning False.
+        If IsNumeric(Field) AndAlso Math.Abs(CDbl(Field)) <= Short.MaxValue Then
+            ' This range is inclusive. Empty text, text that is no number and a number beyond the
+            ' Short range return False.
             IsYearFieldValid = IIf(CShort(Field) >= 1900 And CShort(Field) <= 2030, True, False)
         End If
     End Function
 
     Public Function IsMonthFieldValid(ByVal Field As String) As Boolean
-        If Field <> "" Then
+        If IsNumeric(Field) AndAlso Math.Abs(CDbl(Field)) <= Short.MaxValue Then
             IsMonthFieldValid = IIf(CShort(Field) >= 1 And CShort(Field) <= 12, True, False)
         End If
     End Function
 
     Public Function IsDayFieldValid(ByVal Field As String) As Boolean
-        If Field <> "" Then
+        If IsNumeric(Field) AndAlso Math.Abs(CDbl(Field)) <= Short.MaxValue Then
             IsDayFieldValid = IIf(CShort(Field) >= 1 And CShort(Field) <= 31, True, False)
         End If
     End Function
@@ -475,7 +475,7 @@ Public Class GGUI
                     If Not .PrinterSettings.IsValid Then Throw New InvalidPrinterException(.PrinterSettings)
                     .Print()
                 Catch ex As Exception
-                    MsgBox(GGlobal.GUII.Translator.GetGlobalMessage(GDeclaration.EGGUIDglobalMessages.EGUPrintingFailed) & vbCrLf & vbCrLf & ex.Message, MsgBoxStyle.Critical Or MsgBoxStyle.Question Or MsgBoxStyle.SystemModal)
+                    MsgBox(GGlobal.GUII.Translator.GetGlobalMessage(GDeclaration.EGGUIDglobalMessages.EGUPrintingFailed) & vbCrLf & vbCrLf & ex.Message, MsgBoxStyle.Critical Or MsgBoxStyle.SystemModal)
                 End Try
             End With
         End If
@@ -710,6 +710,7 @@ Public Class GGUI
         ' Disposing the message also disposes its attachments, which releases the attachment
         ' files. This runs even after a failed send.
         MailMSG.Dispose()
+        client.Dispose()
     End Sub
 
 #End Region

@@ -33,6 +33,8 @@ Public Class HelperTests
         Assert.False(GU.IsTimeFieldValid("ab:cd"))
         Assert.True(GU.IsYearFieldValid("2030"))
         Assert.False(GU.IsYearFieldValid("1899"))
+        Assert.False(GU.IsYearFieldValid("abc"))
+        Assert.False(GU.IsMonthFieldValid("40000"))
         Assert.False(GU.IsMonthFieldValid("13"))
         Assert.True(GU.IsDayFieldValid("31"))
         Assert.False(GU.IsDayFieldValid(""))
