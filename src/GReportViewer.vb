@@ -131,7 +131,9 @@ Public Class GReportViewer
     End Sub
 
     Public Shared Function GetReportIcon(ByVal icon As System.Drawing.Icon) As Byte()
-        Return GetReportIcon(icon.ToBitmap)
+        Using image As Bitmap = icon.ToBitmap
+            Return GetReportIcon(image)
+        End Using
     End Function
     ''' <summary>
     ''' Draws the image unscaled onto a 48x48 PictureBox with a grey background and returns the
@@ -153,6 +155,8 @@ Public Class GReportViewer
             reportIcon = stream.ToArray()
             stream.Close()
         End Using
+        pb.Dispose()
+        myBitmap.Dispose()
         Return reportIcon
     End Function
 End Class

@@ -300,11 +300,12 @@ Public Class GShortcut
     ''' (case-sensitive) means a cash-desk-only setup.
     ''' </summary>
     Private Shared Function IsCentral() As Boolean
-        Dim registredSetupTypeKey = Microsoft.Win32.Registry.Users.OpenSubKey(".Default\Software\IXNOREL\Installation")
-        If registredSetupTypeKey Is Nothing Then
-            Return True
-        End If
-        Return String.Compare(CStr(registredSetupTypeKey.GetValue("SetupType", "")), "Sale") <> 0
+        Using registredSetupTypeKey = Microsoft.Win32.Registry.Users.OpenSubKey(".Default\Software\IXNOREL\Installation")
+            If registredSetupTypeKey Is Nothing Then
+                Return True
+            End If
+            Return String.Compare(CStr(registredSetupTypeKey.GetValue("SetupType", "")), "Sale") <> 0
+        End Using
     End Function
 
 End Class

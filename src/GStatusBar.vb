@@ -39,6 +39,8 @@ Public Class GStatusBar
             .Interval = 2000
             .Start()
         End With
+        ' The timer goes with the status bar.
+        AddHandler StatBar.Disposed, Sub() tmrDisplay.Dispose()
         DisplayDateTime()
 
     End Sub

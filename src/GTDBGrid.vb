@@ -45,8 +45,8 @@ Public Class GTDBGrid
         End Get
         Set(ByVal Value As String)
             ' Only a different query marks a change, which is what clears the selection on the
-            ' next Refresh.
-            bReqChanged = Value <> mvarReq
+            ' next Refresh; setting the same query again keeps the mark.
+            bReqChanged = bReqChanged Or Value <> mvarReq
             mvarReq = Value
 
         End Set

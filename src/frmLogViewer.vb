@@ -182,6 +182,8 @@ Public Class frmLogViewer
         lstDate.Items.RemoveAt(selIndex)
         lstDate.SelectedIndex = -1
         txtLog.Text = String.Empty
+        currentFile = String.Empty
+        UpdateContext()
       End If
     End If
   End Sub

@@ -52,7 +52,7 @@ Friend Class frmPassword
             Pass.Newpassword = mskNew1.Text
         Else
             MsgBox(GlobMMessage.FindMessage(4, 8), MsgBoxStyle.Exclamation, _
-                       GlobMMessage.FindMessage(6, 7))
+                       GlobMMessage.FindMessage(4, 7))
             ' Leaves the dialog open with Login and Password unchanged.
             Exit Sub
         End If
