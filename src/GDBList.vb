@@ -53,8 +53,11 @@ Public Class GDBList
         O = New OdbcDataAdapter(query, "DSN=" & dsnName & ";UID=" & GB.UserName & ";PWD=" & GB.Password)
 
         dt = New DataTable
-        O.Fill(dt)
-        O.Dispose()
+        Try
+            O.Fill(dt)
+        Finally
+            O.Dispose()
+        End Try
 
     End Sub
 

@@ -440,10 +440,9 @@ Public Class GGUI
             End If
             .DefaultPageSettings.Landscape = bLandscape
         End With
-        ' This always returns True. A print failure is reported by a message box inside the other
-        ' overload, not to the caller.
+        ' A print failure is reported by a message box inside the other overload and gives False.
         PrintText(text, font, Printer)
-        Return True
+        Return Not PrintFailed
     End Function
     ''' <summary> Print a text directly to the default printer without having to create an other Print notifications </summary>
     ''' <param name="text">text to print</param>
@@ -451,6 +450,7 @@ Public Class GGUI
     ''' <param name="bShowStatus">if true, shows the printing status, else doesn't</param>
     Public Shared Sub PrintText(ByVal text As String, ByVal font As Font, ByVal Printer As PrinterSettings, Optional ByVal bShowStatus As Boolean = False)
 
+        PrintFailed = False
         ' In Visual Basic, Nothing compares equal to "", so both empty and Nothing text print
         ' nothing.
         If text <> "" Then
@@ -475,6 +475,7 @@ Public Class GGUI
                     If Not .PrinterSettings.IsValid Then Throw New InvalidPrinterException(.PrinterSettings)
                     .Print()
                 Catch ex As Exception
+                    PrintFailed = True
                     MsgBox(GGlobal.GUII.Translator.GetGlobalMessage(GDeclaration.EGGUIDglobalMessages.EGUPrintingFailed) & vbCrLf & vbCrLf & ex.Message, MsgBoxStyle.Critical Or MsgBoxStyle.SystemModal)
                 End Try
             End With
@@ -487,6 +488,7 @@ Public Class GGUI
     ''' </summary>
     Private Shared WithEvents PrintDocText As System.Drawing.Printing.PrintDocument
     Private Shared TextToPrint As String
+    Private Shared PrintFailed As Boolean
     Private Shared FontToPrint As Font
     Private Shared Sub PrintDocText_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs) Handles PrintDocText.PrintPage
         Dim nLineFilled As Integer = 0
