@@ -44,10 +44,10 @@ Friend Class frmAmount
             Me.cmdCancel.Text = .GetGlobalMessage(GDeclaration.EGGUIDglobalMessages.EGUCancel)
         End With
         If Me.Text = "" Then
-            Me.Text = GGlobal.GlobMMessage.FindMessage(25, ELabel.EDefaultTitle)
+            Me.Text = GGlobal.GlobMMessage.FindMessage(EGUIDomain.EGUIDfrmAmount, ELabel.EDefaultTitle)
         End If
         If Me.lblAmount.Text = "" Then
-            Me.lblAmount.Text = GGlobal.GlobMMessage.FindMessage(25, ELabel.EDefaultAmountLabel)
+            Me.lblAmount.Text = GGlobal.GlobMMessage.FindMessage(EGUIDomain.EGUIDfrmAmount, ELabel.EDefaultAmountLabel)
         End If
     End Sub
 End Class

@@ -20,7 +20,7 @@ Public Class GCalculate
         Dim H As Integer
         Dim Caption As String
 
-        Caption = GlobMMessage.FindMessage(3, 0) 'Calculate
+        Caption = GlobMMessage.FindMessage(EGUIDomain.EGUIDCalculate, Elabel.ECalculate)
 
         'par défaut
         If Caption = "" Then
@@ -48,7 +48,7 @@ Public Class GCalculate
 
         On Error Resume Next
 
-        Caption = GlobMMessage.FindMessage(3, 0) 'Calculate
+        Caption = GlobMMessage.FindMessage(EGUIDomain.EGUIDCalculate, Elabel.ECalculate)
 
         'par défaut
         If Caption = "" Then

@@ -28,8 +28,8 @@ Public Class GErrorMessage
             frm.ErrorObject = Error_Renamed
             frm.ShowDialog()
         Else
-            MsgInfo = GlobMMessage.FindMessage(1, ELabel.ELInfo)
-            MsgTitle = GlobMMessage.FindMessage(1, ELabel.ELTitle)
+            MsgInfo = GlobMMessage.FindMessage(EGUIDomain.EGUIDErrorMessage, ELabel.ELInfo)
+            MsgTitle = GlobMMessage.FindMessage(EGUIDomain.EGUIDErrorMessage, ELabel.ELTitle)
 
             ' Critical level shows the Exclamation icon; every other level shows the Critical icon
             ' with OK only.
@@ -63,9 +63,9 @@ Public Class GErrorMessage
 
         Dim MsgInfo, MsgTitle, MsgCont As String
 
-        MsgInfo = GlobMMessage.FindMessage(1, ELabel.ELInfo)
-        MsgCont = GlobMMessage.FindMessage(1, ELabel.ELContinu)
-        MsgTitle = GlobMMessage.FindMessage(1, ELabel.ELTitleAdvert)
+        MsgInfo = GlobMMessage.FindMessage(EGUIDomain.EGUIDErrorMessage, ELabel.ELInfo)
+        MsgCont = GlobMMessage.FindMessage(EGUIDomain.EGUIDErrorMessage, ELabel.ELContinu)
+        MsgTitle = GlobMMessage.FindMessage(EGUIDomain.EGUIDErrorMessage, ELabel.ELTitleAdvert)
 
         ' The Info line is inserted only when it is not empty; the continue question always ends
         ' the text.
@@ -83,8 +83,8 @@ Public Class GErrorMessage
     Public Shared Sub DisplaySingleMessage(ByVal M As String)
         Dim Info, Caption As String
 
-        Info = GlobMMessage.FindMessage(1, ELabel.ELInfo)
-        Caption = GlobMMessage.FindMessage(1, ELabel.ELTitle)
+        Info = GlobMMessage.FindMessage(EGUIDomain.EGUIDErrorMessage, ELabel.ELInfo)
+        Caption = GlobMMessage.FindMessage(EGUIDomain.EGUIDErrorMessage, ELabel.ELTitle)
 
         MsgBox(M, MsgBoxStyle.Exclamation, Caption)
 

@@ -111,7 +111,7 @@ Public Class GGUI
             ' A mode is offered when all of its bits are in possibleModes. An enum member with
             ' value 0 would always be offered.
             If (possibleModes And l) = l Then
-                possibleChoices.Add(MMessage.FindMessage(27, l))
+                possibleChoices.Add(MMessage.FindMessage(EGUIDomain.EGUIDLinkEditionMode, l))
                 ' This maps each list position back to its mode, because AskChoice returns only an
                 ' index.
                 linkeditionModes.Add(possibleChoices.Count - 1, l)
@@ -566,8 +566,8 @@ Public Class GGUI
         Dim rc As DialogResult
         Dim rc1 As Boolean
         Dim bf As New OpenFileDialog
-        bf.Title = GGlobal.GlobMMessage.FindMessage(14, 50)
-        bf.Filter = GGlobal.GlobMMessage.FindMessage(14, 51) & " (*.bmp;*.jpg;*.jpeg)|*.bmp;*.jpg;*.jpeg"
+        bf.Title = GGlobal.GlobMMessage.FindMessage(EGUIDomain.EGUIDglobalMessages, EGGUIDglobalMessages.EGUTitleConfig)
+        bf.Filter = GGlobal.GlobMMessage.FindMessage(EGUIDomain.EGUIDglobalMessages, EGGUIDglobalMessages.EGUPicMask) & " (*.bmp;*.jpg;*.jpeg)|*.bmp;*.jpg;*.jpeg"
         bf.FilterIndex = 1
         bf.CheckPathExists = True
         bf.CheckFileExists = True

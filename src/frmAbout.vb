@@ -15,10 +15,10 @@ Friend Class frmAbout
     Public Application As GPLApplication.ApplicationEnum
 
     Private Sub frmAbout_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
-        Me.Text = GGlobal.GlobMMessage.FindMessage(8, ELabel.ETitle)
+        Me.Text = GGlobal.GlobMMessage.FindMessage(EGUIDomain.EGUIDfrmAbout, ELabel.ETitle)
         cmdOK.Text = GGlobal.GUII.Translator.GetGlobalMessage(GDeclaration.EGGUIDglobalMessages.EGUOK)
         lblProductName.Text = GPLApplication.GetApplicationName(Application)
-        lblVersion.Text = GGlobal.GlobMMessage.FindMessage(8, ELabel.ElblVersion) & " " & GBasicCS.GG7.GetAppInstallVersion()
+        lblVersion.Text = GGlobal.GlobMMessage.FindMessage(EGUIDomain.EGUIDfrmAbout, ELabel.ElblVersion) & " " & GBasicCS.GG7.GetAppInstallVersion()
         lblCopyright.Text = GPLApplication.GetProtectionLaw()
         picExe.Image = GPLApplication.GetApplicationImage(Application)
     End Sub

@@ -42,11 +42,11 @@ Friend Class frmConfirm
     End Sub
     Private Sub loadMessage()
         With Me
-            .Text = GGlobal.GlobMMessage.FindMessage(13, ELabel.ETitle)
+            .Text = GGlobal.GlobMMessage.FindMessage(EGUIDomain.EGUIDfrmConfirm, ELabel.ETitle)
             .Label.Text = Question
-            .cmdOK.Text = GGlobal.GlobMMessage.FindMessage(13, ELabel.EcmdOk)
-            .cmdAllOK.Text = GGlobal.GlobMMessage.FindMessage(13, ELabel.EcmdAllOk)
-            .cmdCancel.Text = GGlobal.GlobMMessage.FindMessage(13, ELabel.EcmdCancel)
+            .cmdOK.Text = GGlobal.GlobMMessage.FindMessage(EGUIDomain.EGUIDfrmConfirm, ELabel.EcmdOk)
+            .cmdAllOK.Text = GGlobal.GlobMMessage.FindMessage(EGUIDomain.EGUIDfrmConfirm, ELabel.EcmdAllOk)
+            .cmdCancel.Text = GGlobal.GlobMMessage.FindMessage(EGUIDomain.EGUIDfrmConfirm, ELabel.EcmdCancel)
         End With
     End Sub
     Private Sub frmConfirm_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load

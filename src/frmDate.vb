@@ -35,9 +35,9 @@ Friend Class frmDate
     End Sub
 
     Private Sub LoadMessage()
-        If Me.Text = "" Then Me.Text = GGlobal.GlobMMessage.FindMessage(22, ELabel.ETitle)
-        If lblDate.Text = "" Then lblDate.Text = GGlobal.GlobMMessage.FindMessage(22, ELabel.ElblDate)
-        lblStatus.Text = GGlobal.GlobMMessage.FindMessage(22, ELabel.EDateOut)
+        If Me.Text = "" Then Me.Text = GGlobal.GlobMMessage.FindMessage(EGUIDomain.EGUIDfrmDate, ELabel.ETitle)
+        If lblDate.Text = "" Then lblDate.Text = GGlobal.GlobMMessage.FindMessage(EGUIDomain.EGUIDfrmDate, ELabel.ElblDate)
+        lblStatus.Text = GGlobal.GlobMMessage.FindMessage(EGUIDomain.EGUIDfrmDate, ELabel.EDateOut)
         cmdOK.Text = GGlobal.GUII.Translator.GetGlobalMessage(GDeclaration.EGGUIDglobalMessages.EGUOK)
         cmdCancel.Text = GGlobal.GUII.Translator.GetGlobalMessage(GDeclaration.EGGUIDglobalMessages.EGUCancel)
     End Sub

@@ -18,7 +18,7 @@ Friend Class frmDay
     Public EndDate As GBasic.GBDate
 
     Private Sub frmDay_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
-        Me.Text = GGlobal.GlobMMessage.FindMessage(21, ELabel.ETitle)
+        Me.Text = GGlobal.GlobMMessage.FindMessage(EGUIDomain.EGUIDfrmDay, ELabel.ETitle)
         cmdOK.Text = GGlobal.GUII.Translator.GetGlobalMessage(GDeclaration.EGGUIDglobalMessages.EGUOK)
         cmdCancel.Text = GGlobal.GUII.Translator.GetGlobalMessage(GDeclaration.EGGUIDglobalMessages.EGUCancel)
         ' Only the days from StartDate to EndDate can be chosen.

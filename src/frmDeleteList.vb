@@ -19,8 +19,8 @@ Friend Class frmDeleteList
     Public DeleteList As GDeleteList
 
     Private Sub frmDeleteList_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
-        Me.Text = GGlobal.GlobMMessage.FindMessage(2, ELabel.ETitle)
-        lblList.Text = GGlobal.GlobMMessage.FindMessage(2, ELabel.ElblList)
+        Me.Text = GGlobal.GlobMMessage.FindMessage(EGUIDomain.EGUIDDeleteList, ELabel.ETitle)
+        lblList.Text = GGlobal.GlobMMessage.FindMessage(EGUIDomain.EGUIDDeleteList, ELabel.ElblList)
         cmdDelete.Text = GGlobal.GUII.Translator.GetGlobalMessage(GDeclaration.EGGUIDglobalMessages.EGUDelete)
         cmdCancel.Text = GGlobal.GUII.Translator.GetGlobalMessage(GDeclaration.EGGUIDglobalMessages.EGUCancel)
         chkOption.Visible = False

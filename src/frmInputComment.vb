@@ -16,7 +16,7 @@ Friend Class frmInputComment
     ''' returns True.
     ''' </summary>
     Public Function InputValue(ByVal Caption As String, ByVal Text As String, ByRef Value As String, ByVal DefaultValue As String) As Boolean
-        Me.Text = IIf(Caption = "", GGlobal.GlobMMessage.FindMessage(12, ELabel.ETitle), Caption)
+        Me.Text = IIf(Caption = "", GGlobal.GlobMMessage.FindMessage(EGUIDomain.EGUIDfrmInputComment, ELabel.ETitle), Caption)
         lblText.Text = Text
         txtValue.Text = DefaultValue
         cmdOK.Text = GGlobal.GUII.Translator.GetGlobalMessage(GDeclaration.EGGUIDglobalMessages.EGUOK)

@@ -37,9 +37,9 @@ Friend Class frmInteger
     End Sub
 
     Private Sub LoadMessage()
-        If Me.Text = "" Then Me.Text = GGlobal.GlobMMessage.FindMessage(24, ELabel.ETitle)
-        If lblValue.Text = "" Then lblValue.Text = GGlobal.GlobMMessage.FindMessage(24, ELabel.ElblValue)
-        lblStatus.Text = GGlobal.GlobMMessage.FindMessage(24, ELabel.EValueOut) & " " & minValue & " - " & maxValue
+        If Me.Text = "" Then Me.Text = GGlobal.GlobMMessage.FindMessage(EGUIDomain.EGUIDfrmInteger, ELabel.ETitle)
+        If lblValue.Text = "" Then lblValue.Text = GGlobal.GlobMMessage.FindMessage(EGUIDomain.EGUIDfrmInteger, ELabel.ElblValue)
+        lblStatus.Text = GGlobal.GlobMMessage.FindMessage(EGUIDomain.EGUIDfrmInteger, ELabel.EValueOut) & " " & minValue & " - " & maxValue
         cmdOK.Text = GGlobal.GUII.Translator.GetGlobalMessage(GDeclaration.EGGUIDglobalMessages.EGUOK)
         cmdCancel.Text = GGlobal.GUII.Translator.GetGlobalMessage(GDeclaration.EGGUIDglobalMessages.EGUCancel)
     End Sub

@@ -92,18 +92,18 @@ Public Class frmMailMessage
     End Sub
 
     Private Sub loadMessage()
-        Me.Text = GlobMMessage.FindMessage(28, 0)
-        lblInfo.Text = GlobMMessage.FindMessage(28, CInt(ELabel.ElblInfo))
+        Me.Text = GlobMMessage.FindMessage(EGUIDomain.EGUIDfrmMailMessage, ELabel.ETitle)
+        lblInfo.Text = GlobMMessage.FindMessage(EGUIDomain.EGUIDfrmMailMessage, ELabel.ElblInfo)
         cmdCancel.Text = GUII.Translator.GetGlobalMessage(GDeclaration.EGGUIDglobalMessages.EGUCancel)
-        cmdOK.Text = GlobMMessage.FindMessage(28, CInt(ELabel.EcmdSend))
-        lblAttach.Text = GlobMMessage.FindMessage(28, CInt(ELabel.ElblAttach))
-        lblBCC.Text = GlobMMessage.FindMessage(28, CInt(ELabel.ElblBCC))
-        lblBody.Text = GlobMMessage.FindMessage(28, CInt(ELabel.ElblMessage))
-        lblCC.Text = GlobMMessage.FindMessage(28, CInt(ELabel.ElblCC))
-        lblFrom.Text = GlobMMessage.FindMessage(28, CInt(ELabel.ElblFrom))
-        lblSubject.Text = GlobMMessage.FindMessage(28, CInt(ELabel.ElblSubject))
-        lblTo.Text = GlobMMessage.FindMessage(28, CInt(ELabel.ElblTo))
-        chkDeliveryNotification.Text = GlobMMessage.FindMessage(28, CInt(ELabel.EchkDeliveryNotif))
+        cmdOK.Text = GlobMMessage.FindMessage(EGUIDomain.EGUIDfrmMailMessage, ELabel.EcmdSend)
+        lblAttach.Text = GlobMMessage.FindMessage(EGUIDomain.EGUIDfrmMailMessage, ELabel.ElblAttach)
+        lblBCC.Text = GlobMMessage.FindMessage(EGUIDomain.EGUIDfrmMailMessage, ELabel.ElblBCC)
+        lblBody.Text = GlobMMessage.FindMessage(EGUIDomain.EGUIDfrmMailMessage, ELabel.ElblMessage)
+        lblCC.Text = GlobMMessage.FindMessage(EGUIDomain.EGUIDfrmMailMessage, ELabel.ElblCC)
+        lblFrom.Text = GlobMMessage.FindMessage(EGUIDomain.EGUIDfrmMailMessage, ELabel.ElblFrom)
+        lblSubject.Text = GlobMMessage.FindMessage(EGUIDomain.EGUIDfrmMailMessage, ELabel.ElblSubject)
+        lblTo.Text = GlobMMessage.FindMessage(EGUIDomain.EGUIDfrmMailMessage, ELabel.ElblTo)
+        chkDeliveryNotification.Text = GlobMMessage.FindMessage(EGUIDomain.EGUIDfrmMailMessage, ELabel.EchkDeliveryNotif)
     End Sub
 
     Private Sub cmdCancel_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdCancel.Click

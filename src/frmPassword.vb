@@ -51,8 +51,8 @@ Friend Class frmPassword
         If Trim(mskNew1.Text) = Trim(mskNew2.Text) Then
             Pass.Newpassword = mskNew1.Text
         Else
-            MsgBox(GlobMMessage.FindMessage(4, 8), MsgBoxStyle.Exclamation, _
-                       GlobMMessage.FindMessage(4, 7))
+            MsgBox(GlobMMessage.FindMessage(EGUIDomain.EGUIDPassword, ELabel.EmsgInvalidPassword), MsgBoxStyle.Exclamation, _
+                       GlobMMessage.FindMessage(EGUIDomain.EGUIDPassword, ELabel.EmsgInvalidPasswordTitle))
             ' Leaves the dialog open with Login and Password unchanged.
             Exit Sub
         End If
@@ -83,14 +83,14 @@ Friend Class frmPassword
     End Sub
 	
     Private Sub LoadMessage()
-        Me.Text = GlobMMessage.FindMessage(4, ELabel.ETitle)
-        lblPassword.Text = GlobMMessage.FindMessage(4, ELabel.ElblPassword)
-        cmdOK.Text = GlobMMessage.FindMessage(4, ELabel.EcmdOk)
-        cmdCancel.Text = GlobMMessage.FindMessage(4, ELabel.EcmdCancel)
-        cmdChange.Text = GlobMMessage.FindMessage(4, ELabel.EcmdChange)
-        lblNew1.Text = GlobMMessage.FindMessage(4, ELabel.ElblNew1)
-        lblNew2.Text = GlobMMessage.FindMessage(4, ELabel.ElblNew2)
-        lblLogin.Text = GlobMMessage.FindMessage(4, ELabel.ElblLogin)
+        Me.Text = GlobMMessage.FindMessage(EGUIDomain.EGUIDPassword, ELabel.ETitle)
+        lblPassword.Text = GlobMMessage.FindMessage(EGUIDomain.EGUIDPassword, ELabel.ElblPassword)
+        cmdOK.Text = GlobMMessage.FindMessage(EGUIDomain.EGUIDPassword, ELabel.EcmdOk)
+        cmdCancel.Text = GlobMMessage.FindMessage(EGUIDomain.EGUIDPassword, ELabel.EcmdCancel)
+        cmdChange.Text = GlobMMessage.FindMessage(EGUIDomain.EGUIDPassword, ELabel.EcmdChange)
+        lblNew1.Text = GlobMMessage.FindMessage(EGUIDomain.EGUIDPassword, ELabel.ElblNew1)
+        lblNew2.Text = GlobMMessage.FindMessage(EGUIDomain.EGUIDPassword, ELabel.ElblNew2)
+        lblLogin.Text = GlobMMessage.FindMessage(EGUIDomain.EGUIDPassword, ELabel.ElblLogin)
     End Sub
 
     Private Sub ResizeFrame()

@@ -50,15 +50,15 @@ Partial Friend Class frmPeriod
 	Private Sub LoadMessage()
 		' IIf evaluates both branches, so FindMessage runs even when a title was given; an empty
 		' title falls back to message 23/ETitle.
-		Me.Text = IIf(Me.Text = "", GGlobal.GlobMMessage.FindMessage(23, EfrmPeriod.ETitle), Me.Text)
+		Me.Text = IIf(Me.Text = "", GGlobal.GlobMMessage.FindMessage(EGUIDomain.EGUIDfrmPeriod, EfrmPeriod.ETitle), Me.Text)
 		
 		Me.cmdOK.Text = GGlobal.GUII.Translator.GetGlobalMessage(GDeclaration.EGGUIDglobalMessages.EGUOK)
 		Me.cmdCancel.Text = GGlobal.GUII.Translator.GetGlobalMessage(GDeclaration.EGGUIDglobalMessages.EGUCancel)
 		
-		lblDate1.Text = GGlobal.GlobMMessage.FindMessage(23, EfrmPeriod.ElblDate1)
-		lblDate2.Text = GGlobal.GlobMMessage.FindMessage(23, EfrmPeriod.ElblDate2)
+		lblDate1.Text = GGlobal.GlobMMessage.FindMessage(EGUIDomain.EGUIDfrmPeriod, EfrmPeriod.ElblDate1)
+		lblDate2.Text = GGlobal.GlobMMessage.FindMessage(EGUIDomain.EGUIDfrmPeriod, EfrmPeriod.ElblDate2)
 		
-		lblStatus.Text = GGlobal.GlobMMessage.FindMessage(23, EfrmPeriod.EPeriodOut)
+		lblStatus.Text = GGlobal.GlobMMessage.FindMessage(EGUIDomain.EGUIDfrmPeriod, EfrmPeriod.EPeriodOut)
 	End Sub
 	
 	Private Sub cmdCancel_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdCancel.Click

@@ -83,14 +83,14 @@ Partial Friend Class frmPrintList
 	
 	Private Sub LoadMessage()
 		If Title = "" Then
-			Me.Text = GGlobal.GlobMMessage.FindMessage(11, EfrmPrintList.ELTitle)
+			Me.Text = GGlobal.GlobMMessage.FindMessage(EGUIDomain.EGUIDfrmPrintList, EfrmPrintList.ELTitle)
 		Else
 			Me.Text = Title
 		End If
 		
-		Me.ToolTip1.SetToolTip(cmdShow, GGlobal.GlobMMessage.FindMessage(11, EfrmPrintList.ELShow))
-		Me.ToolTip1.SetToolTip(cmdPrint, GGlobal.GlobMMessage.FindMessage(11, EfrmPrintList.ELPrint))
-		cmdCancel.Text = GGlobal.GlobMMessage.FindMessage(11, EfrmPrintList.ELCancel)
+		Me.ToolTip1.SetToolTip(cmdShow, GGlobal.GlobMMessage.FindMessage(EGUIDomain.EGUIDfrmPrintList, EfrmPrintList.ELShow))
+		Me.ToolTip1.SetToolTip(cmdPrint, GGlobal.GlobMMessage.FindMessage(EGUIDomain.EGUIDfrmPrintList, EfrmPrintList.ELPrint))
+		cmdCancel.Text = GGlobal.GlobMMessage.FindMessage(EGUIDomain.EGUIDfrmPrintList, EfrmPrintList.ELCancel)
 	End Sub
 
 	''' <summary>

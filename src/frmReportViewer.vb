@@ -63,7 +63,7 @@ Friend Class frmReportViewer
     Private Function GetMessage(ByVal code As EfrmReportViewer) As String
         '==================================================================
 
-        Return (GGlobal.GlobMMessage.FindMessage(26, CInt(code)))
+        Return GGlobal.GlobMMessage.FindMessage(EGUIDomain.EGUIDfrmReportViewer, code)
     End Function
 
 

@@ -62,7 +62,7 @@ Partial Friend Class frmSplash
         On Error GoTo 0
 
         Me.lblCopyright.Text = GPLApplication.GetProtectionLaw()
-        Me.lblVersion.Text = GlobMMessage.FindMessage(7, 0) & " " & GBasicCS.GG7.GetAppInstallVersion()
+        Me.lblVersion.Text = GlobMMessage.FindMessage(EGUIDomain.EGUIDfrmSplash, EfrmSplash.ElblVersion) & " " & GBasicCS.GG7.GetAppInstallVersion()
 
         'Petit image de l'application
         Me.picExe.Image = GPLApplication.GetApplicationImage(Application)
