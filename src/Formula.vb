@@ -9,15 +9,15 @@ Friend Class Formula
     End Sub
     Public Sub New(ReportName As String, rank As Integer, FormulaValue As String)
         Me.Report = ReportName
-        Me.index = (rank)
-        Me.name = (String.Empty)
-        Me.value = (FormulaValue)
+        Me.index = rank
+        Me.name = String.Empty
+        Me.value = FormulaValue
     End Sub
     Public Sub New(ReportName As String, FormulaName As String, FormulaValue As String)
-        Me.Report = (ReportName)
+        Me.Report = ReportName
         Me.index = -1
-        Me.name = (FormulaName)
-        Me.value = (FormulaValue)
+        Me.name = FormulaName
+        Me.value = FormulaValue
     End Sub
     ''' <summary>
     ''' The rank is used when it is above 0, otherwise the name; report "Sales" with rank 3
@@ -28,7 +28,7 @@ Friend Class Formula
             If index > 0 Then
                 Return Report + index.ToString()
             Else
-                Return (Report) + name
+                Return Report + name
             End If
         End Get
     End Property

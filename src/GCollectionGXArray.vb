@@ -63,19 +63,19 @@ Public Class GCollectionGXArray
 
     Public ReadOnly Property SyncRoot() As Object Implements System.Collections.ICollection.SyncRoot
         Get
-            SyncRoot = (CType(coll, System.Collections.ICollection)).SyncRoot
+            SyncRoot = CType(coll, System.Collections.ICollection).SyncRoot
         End Get
     End Property
 
     Public Function Contains(ByVal value As GXArray) As Boolean
-        Contains = (CType(coll, System.Collections.IList)).Contains(value)
+        Contains = CType(coll, System.Collections.IList).Contains(value)
 
     End Function
 
     Public Function IndexOf(ByVal value As GXArray) As Integer
         ' IList.IndexOf is 0-based, so adding 1 gives the Collection position and 0 when the item
         ' is absent (-1 + 1).
-        IndexOf = (CType(coll, System.Collections.IList)).IndexOf(value) + 1
+        IndexOf = CType(coll, System.Collections.IList).IndexOf(value) + 1
 
     End Function
 

@@ -81,9 +81,8 @@ Public Class GErrorMessage
     ''' Shows the message under the error title with an Exclamation icon and no system-modal style.
     ''' </summary>
     Public Shared Sub DisplaySingleMessage(ByVal M As String)
-        Dim Info, Caption As String
+        Dim Caption As String
 
-        Info = GlobMMessage.FindMessage(EGUIDomain.EGUIDErrorMessage, ELabel.ELInfo)
         Caption = GlobMMessage.FindMessage(EGUIDomain.EGUIDErrorMessage, ELabel.ELTitle)
 
         MsgBox(M, MsgBoxStyle.Exclamation, Caption)

@@ -75,11 +75,9 @@ Public Class GGUI
     End Sub
 
     Public Function AskAmount(ByRef [Amount] As GBasic.GBDouble, ByVal [ViewFormat] As String, ByVal [Title] As String, ByVal [AmountLabel] As String, ByVal [Icon] As System.Drawing.Icon) As System.Windows.Forms.DialogResult
-        Dim r As DialogResult
         Dim frmi As New frmAmount()
         frmi.Init([Amount], [ViewFormat], [Title], [AmountLabel], [Icon])
-        r = frmi.ShowDialog()
-        Return r
+        Return frmi.ShowDialog()
     End Function
     Public Sub AskPeriod(ByRef d1 As GBasic.GBDate, ByRef d2 As GBasic.GBDate, ByRef minDate As GBasic.GBDate, ByRef maxDate As GBasic.GBDate, ByRef canceled As GBasic.GBBoolean, ByRef Title As String)
         Dim frmp As New frmPeriod
@@ -170,7 +168,6 @@ Public Class GGUI
 
 
     Public Function ShowDeleteList(ByRef delList As GDeleteList, ByRef Links As Collection) As System.Windows.Forms.DialogResult
-        Dim ret As DialogResult
         Dim i As Int16
         Dim frmdl As New frmDeleteList
         frmdl.DeleteList = delList
@@ -178,8 +175,7 @@ Public Class GGUI
         For i = 1 To Links.Count
             frmdl.lst.Items.Add(Links.Item(i))
         Next
-        ret = frmdl.ShowDialog()
-        Return ret
+        Return frmdl.ShowDialog()
     End Function
 
 
@@ -222,7 +218,6 @@ Public Class GGUI
         ' Answer is read before the form is disposed.
         Answer = frmc.Answer
         frmc.Dispose()
-        frmc = Nothing
     End Sub
     Public Sub ShowPrintList(ByRef listItems() As String, ByRef destination As GReportViewer.DestinationEnum, ByRef item As String, Optional ByRef withButtons As Boolean = True, Optional ByRef Title As String = "")
 
@@ -323,19 +318,19 @@ Public Class GGUI
         If IsNumeric(Field) AndAlso Math.Abs(CDbl(Field)) <= Short.MaxValue Then
             ' This range is inclusive. Empty text, text that is no number and a number beyond the
             ' Short range return False.
-            IsYearFieldValid = IIf(CShort(Field) >= 1900 And CShort(Field) <= 2030, True, False)
+            IsYearFieldValid = CShort(Field) >= 1900 And CShort(Field) <= 2030
         End If
     End Function
 
     Public Function IsMonthFieldValid(ByVal Field As String) As Boolean
         If IsNumeric(Field) AndAlso Math.Abs(CDbl(Field)) <= Short.MaxValue Then
-            IsMonthFieldValid = IIf(CShort(Field) >= 1 And CShort(Field) <= 12, True, False)
+            IsMonthFieldValid = CShort(Field) >= 1 And CShort(Field) <= 12
         End If
     End Function
 
     Public Function IsDayFieldValid(ByVal Field As String) As Boolean
         If IsNumeric(Field) AndAlso Math.Abs(CDbl(Field)) <= Short.MaxValue Then
-            IsDayFieldValid = IIf(CShort(Field) >= 1 And CShort(Field) <= 31, True, False)
+            IsDayFieldValid = CShort(Field) >= 1 And CShort(Field) <= 31
         End If
     End Function
 
@@ -412,9 +407,7 @@ Public Class GGUI
     Public Shared Function ConvertImageToIcon(ByVal img As System.Drawing.Image) As Icon
         ' img must be a Bitmap, or the cast throws. The Icon created from a handle does not own
         ' that handle, so disposing the Icon does not free it.
-        Dim ptr As IntPtr = CType(img, Bitmap).GetHicon
-        Dim ico As Icon = Icon.FromHandle(ptr)
-        Return ico
+        Return Icon.FromHandle(CType(img, Bitmap).GetHicon)
     End Function
 
     Public Function GetItemString(ByVal Control As ListBox, ByVal Index As Integer) As String
@@ -500,7 +493,7 @@ Public Class GGUI
         e.Graphics.PageUnit = GraphicsUnit.Point
         Dim page As New SizeF(e.PageSettings.PaperSize.Width * 0.72F, e.PageSettings.PaperSize.Height * 0.72F)
         If e.PageSettings.Landscape Then page = New SizeF(page.Height, page.Width)
-        Dim bound As New RectangleF(0.0F, CSng(720 / 25.4), page.Width - 0.0F, page.Height - CSng(1440 / 25.4))
+        Dim bound As New RectangleF(0.0F, CSng(720 / 25.4), page.Width, page.Height - CSng(1440 / 25.4))
 
         ' The measure uses the same bounds and StringFormat as DrawString, so nCharFilled is
         ' exactly the number of characters that land on this page.
@@ -563,8 +556,6 @@ Public Class GGUI
     ''' <summary> Show the file browse dialogue box to let the user choose a picture </summary>
     ''' <param name="PicFileName">in/out parameter. the browse dialogue box is initialized with PicFileName</param>
     Public Shared Function PicBrowser(ByRef PicFileName As String) As Boolean
-        Dim rc As DialogResult
-        Dim rc1 As Boolean
         Dim bf As New OpenFileDialog
         bf.Title = GGlobal.GlobMMessage.FindMessage(EGUIDomain.EGUIDglobalMessages, EGGUIDglobalMessages.EGUTitleConfig)
         bf.Filter = GGlobal.GlobMMessage.FindMessage(EGUIDomain.EGUIDglobalMessages, EGGUIDglobalMessages.EGUPicMask) & " (*.bmp;*.jpg;*.jpeg)|*.bmp;*.jpg;*.jpeg"
@@ -582,16 +573,13 @@ Public Class GGUI
             End If
         Catch
         End Try
-        rc = bf.ShowDialog
-        If rc <> Windows.Forms.DialogResult.OK Then
-            rc1 = False
+        If bf.ShowDialog <> Windows.Forms.DialogResult.OK Then
+            Return False
         Else
             ' PicFileName is changed only on OK.
             PicFileName = bf.FileName
-            bf = Nothing
-            rc1 = True
+            Return True
         End If
-        Return rc1
     End Function
 #End Region
 
@@ -612,7 +600,7 @@ Public Class GGUI
 
         ' Get First mail address
         If mailParam.MSMail_ToList.Contains(";") Then
-            parts = mailParam.MSMail_ToList.Split(CChar(";"))
+            parts = mailParam.MSMail_ToList.Split(";"c)
             ' The first address goes to the constructor and the rest are added below. Empty
             ' entries after the first are skipped.
             MailTo = parts(0)
@@ -635,7 +623,7 @@ Public Class GGUI
         ' If Any CC --> Add all CC
         If Not String.IsNullOrEmpty(mailParam.MSMail_ccList) Then
             If mailParam.MSMail_ccList.Contains(";") Then
-                parts = mailParam.MSMail_ccList.Split(CChar(";"))
+                parts = mailParam.MSMail_ccList.Split(";"c)
                 For Each CCMail As String In parts
                     If Not String.IsNullOrEmpty(CCMail.Trim) Then
                         MailMSG.CC.Add(CCMail)
@@ -649,7 +637,7 @@ Public Class GGUI
         ' If any BCC --> add all BCC
         If Not String.IsNullOrEmpty(mailParam.MSMail_bccList) Then
             If mailParam.MSMail_bccList.Contains(";") Then
-                parts = mailParam.MSMail_bccList.Split(CChar(";"))
+                parts = mailParam.MSMail_bccList.Split(";"c)
                 For Each BCCMail As String In parts
                     If Not String.IsNullOrEmpty(BCCMail.Trim) Then
                         MailMSG.Bcc.Add(BCCMail)
@@ -671,9 +659,8 @@ Public Class GGUI
         End If
 
         ' Add to Attachment or Attachments each path
-        Dim attach As Attachment = Nothing
         If mailParam.MSMail_AttachmentName.Contains(";") Then
-            parts = mailParam.MSMail_AttachmentName.Split(CChar(";"))
+            parts = mailParam.MSMail_AttachmentName.Split(";"c)
             For Each AttachMail As String In parts
                 If Not String.IsNullOrEmpty(AttachMail.Trim) Then
                     MailMSG.Attachments.Add(New Attachment(AttachMail))
@@ -707,8 +694,6 @@ Public Class GGUI
             ' tell that sending failed.
             MsgBox(ex.ToString, MsgBoxStyle.Critical)
         End Try
-        ' Free object
-        If attach IsNot Nothing Then attach.Dispose()
         ' Disposing the message also disposes its attachments, which releases the attachment
         ' files. This runs even after a failed send.
         MailMSG.Dispose()

@@ -88,7 +88,6 @@ Public Class GReportViewer
                 End If
                 visu.ShowDialog()
                 visu.Dispose()
-                visu = Nothing
 
             Case DestinationEnum.ToMail
                 ' Without mail settings this destination does nothing. The same holds for ToFile
@@ -153,7 +152,6 @@ Public Class GReportViewer
         Using stream As New System.IO.MemoryStream
             myBitmap.Save(stream, System.Drawing.Imaging.ImageFormat.Png)
             reportIcon = stream.ToArray()
-            stream.Close()
         End Using
         pb.Dispose()
         myBitmap.Dispose()

@@ -42,7 +42,6 @@ Public Class GShortcut
             Me.target = exeName
             Me.targetDir = GBasic.GGBasic.GetExePath()
             isExeTarget = True
-            opt = opt
             Me.bCreate = bCreate
         End Sub
         ''' <summary>
@@ -55,7 +54,6 @@ Public Class GShortcut
             Me.target = exeName
             Me.targetDir = exeDirectory
             isExeTarget = True
-            opt = opt
             Me.bCreate = bCreate
         End Sub
         ''' <summary>
@@ -214,14 +212,13 @@ Public Class GShortcut
                     ' The icon file is named after the enum member, e.g. Sale becomes
                     ' "Sale.ico" under Picture. It is written once and reused afterwards, so a
                     ' changed icon needs the old file deleted.
-                    Dim iconFile = (Path.Combine(Path.Combine(UpgradeSupport.GBasicGBGlobal_definst.GB.G7Path, "Picture"), item.application.ToString) + ".ico")
+                    Dim iconFile = Path.Combine(Path.Combine(UpgradeSupport.GBasicGBGlobal_definst.GB.G7Path, "Picture"), item.application.ToString) + ".ico"
                     If Not File.Exists(iconFile) Then
                         Using stream As IO.FileStream = File.OpenWrite(iconFile)
                             Using ico As Drawing.Icon = UpgradeSupport.GGPLApplication_definst.GetApplicationIcon(item.application)
                                 ico.Save(stream)
                             End Using
                             stream.Flush()
-                            stream.Dispose()
                         End Using
                     End If
                     .IconPath = iconFile
@@ -233,10 +230,8 @@ Public Class GShortcut
                 Try
                     .Save(item.GetShortcutFile(Folder))
                 Catch ex As Exception
-                    .Dispose()
                     Return False
                 End Try
-                .Dispose()
             End With
         End Using
         Return True
@@ -280,9 +275,8 @@ Public Class GShortcut
         Dim Folder = Path.Combine(UpgradeSupport.GBasicGBGlobal_definst.GB.FSystem.SysSpecialFolder.GetDesktopDirectoryCommon(False), UpgradeSupport.GGPLApplication_definst.GetProductName)
         Dim subFolder = IO.Path.Combine(UpgradeSupport.GBasicGBGlobal_definst.GB.FSystem.SysSpecialFolder.GetProgramsCommon(False), UpgradeSupport.GGPLApplication_definst.GetProductName)
 
-        Dim bDesktop = False
         Dim bCentral = IsCentral()
-        bDesktop = CreateShorcuts(Folder, bCentral)
+        Dim bDesktop = CreateShorcuts(Folder, bCentral)
         If Not bDesktop Then
             Return False
         Else

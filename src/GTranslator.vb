@@ -13,7 +13,7 @@ Public Class GTranslator
     '* Returns    : The global message
     '*-----------------------------------------------------------------------*
     Function GetGlobalMessage(ByVal Code As EGGUIDglobalMessages) As String
-        Return GlobMMessage.FindMessage(eGUIDomain.eGUIDglobalMessages, Code)
+        Return GlobMMessage.FindMessage(EGUIDomain.EGUIDglobalMessages, Code)
     End Function
 
     '*-----------------------------------------------------------------------*
@@ -23,9 +23,7 @@ Public Class GTranslator
     '* Returns    : The date time label
     '*-----------------------------------------------------------------------*
     Function GetDateTimeLabel(ByVal Code As EGUIDateTimeLabel) As String
-        Dim mess As String
-        mess = GlobMMessage.FindMessage(eGUIDomain.eGUIDDateTimeLabel, Code)
-        Return mess
+        Return GlobMMessage.FindMessage(EGUIDomain.EGUIDDateTimeLabel, Code)
     End Function
 
     '*-----------------------------------------------------------------------*
@@ -35,11 +33,9 @@ Public Class GTranslator
     '* Returns    : The date time label plural
     '*-----------------------------------------------------------------------*
     Function GetDateTimeLabelPlural(ByVal Code As EGUIDateTimeLabel) As String
-        Dim mess As String
         ' The plural labels use their own domain but the same EGUIDateTimeLabel codes as the
         ' singular ones, so both domains must hold an entry for each code.
-        mess = GlobMMessage.FindMessage(eGUIDomain.eGUIDDateTimeLabelPlural, Code)
-        Return mess
+        Return GlobMMessage.FindMessage(EGUIDomain.EGUIDDateTimeLabelPlural, Code)
     End Function
 
     '*-----------------------------------------------------------------------*
@@ -47,9 +43,7 @@ Public Class GTranslator
     '* Purpose    : Get message for GUI months labels
     '*-----------------------------------------------------------------------*
     Function GetMonthLabel(ByVal Month_Renamed As EGUIMonthLabel) As String
-        Dim mess As String
-        mess = (GlobMMessage.FindMessage(eGUIDomain.eGUIDMonthLabel, Month_Renamed))
-        Return mess
+        Return GlobMMessage.FindMessage(EGUIDomain.EGUIDMonthLabel, Month_Renamed)
     End Function
 
     '*-----------------------------------------------------------------------*
@@ -57,9 +51,7 @@ Public Class GTranslator
     '* Purpose    : Get message for GUI day labels
     '*-----------------------------------------------------------------------*
     Function GetDayLabel(ByVal Day_Renamed As EGUIDaylabel) As String
-        Dim mess As String
-        mess = GlobMMessage.FindMessage(eGUIDomain.eGUIDDayLabel, Day_Renamed)
-        Return mess
+        Return GlobMMessage.FindMessage(EGUIDomain.EGUIDDayLabel, Day_Renamed)
     End Function
 
     '*-----------------------------------------------------------------------*
@@ -67,11 +59,9 @@ Public Class GTranslator
     '* Purpose    : Get message for GUI shortened months labels
     '*-----------------------------------------------------------------------*
     Function GetMonthShortLabel(ByVal Month_Renamed As EGUIMonthLabel) As String
-        Dim mess As String
         ' Takes the same month codes as GetMonthLabel (1 to 12) but looks them up in the
         ' short-label domain.
-        mess = GlobMMessage.FindMessage(eGUIDomain.eGUIDMonthShortLabel, Month_Renamed)
-        Return mess
+        Return GlobMMessage.FindMessage(EGUIDomain.EGUIDMonthShortLabel, Month_Renamed)
     End Function
 
 
@@ -80,10 +70,7 @@ Public Class GTranslator
     '* Purpose    : Get message for GUI shortened day labels
     '*-----------------------------------------------------------------------*
     Function GetDayShortLabel(ByVal Day_Renamed As EGUIDaylabel) As String
-        Dim mess As String
-        mess = GlobMMessage.FindMessage(eGUIDomain.eGUIDDayShortLabel, Day_Renamed)
-
-        GetDayShortLabel = mess
+        Return GlobMMessage.FindMessage(EGUIDomain.EGUIDDayShortLabel, Day_Renamed)
     End Function
 
     '*-----------------------------------------------------------------------*
@@ -91,7 +78,6 @@ Public Class GTranslator
     '* Purpose    : Trim the message and returns the label
     '*-----------------------------------------------------------------------*
     Function GetCleanMessage(ByVal Message As String) As String
-        Dim Label_Renamed As String
         Dim i As Integer
         Dim Label As String
         Label = ""
@@ -111,8 +97,7 @@ Public Class GTranslator
                 Label = Left(Label, Len(Label) - 1)
             End If
         End If
-        Label_Renamed = Trim(Label)
-        GetCleanMessage = Label_Renamed
+        GetCleanMessage = Trim(Label)
     End Function
 
 

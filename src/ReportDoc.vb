@@ -76,7 +76,6 @@ Public Class GReportDoc
             If Parameters.Count > 0 Then grv.Parameters = Parameters
             If Not String.IsNullOrEmpty(_MailParams.MSMail_Server) Then grv.Mail_Parameter = _MailParams
             grv.Print(docprint, _PrinterName)
-            grv = Nothing
 
             doc.Dispose()
             Reset()
@@ -91,8 +90,7 @@ Public Class GReportDoc
             ' value "rep" and password "x". If the first value has no ';' after it, Remove(-1)
             ' throws.
             Dim temp As String = Value.Substring(Value.IndexOf("="c) + 1)
-            Dim ind As Integer = temp.IndexOf(";"c)
-            Dim source As String = temp.Remove(ind)
+            Dim source As String = temp.Remove(temp.IndexOf(";"c))
             temp = temp.Substring(temp.IndexOf("="c) + 1)
             Dim db As String = temp.Remove(temp.IndexOf(";"c))
             temp = temp.Substring(temp.IndexOf("="c) + 1)
@@ -101,8 +99,7 @@ Public Class GReportDoc
                 pwd = pwd.Remove(pwd.IndexOf(";"c))
             End If
             Dim dbtest As String = source
-            Dim dsn As New GBasic.GDsn
-            dsn = GBasic.GDsn.GetDSN(source)
+            Dim dsn As GBasic.GDsn = GBasic.GDsn.GetDSN(source)
             If dsn.Type = GBasic.GDeclaration.EDBDriverType.dbSQLServer Then
                 dbtest = dsn.SQLDatabase
             End If
@@ -232,7 +229,6 @@ Public Class GReportDoc
                         subConnectionInfo.Password = connector.UserPwd
                         subConnectionInfo.ServerName = connector.ServerOrDsn
                         subConnectionInfo.UserID = connector.UserId
-                        connector = Nothing
                     Else
                         If cryConnectionInfo Is Nothing Then Continue For
                         subConnectionInfo = cryConnectionInfo
@@ -515,10 +511,9 @@ Public Class GReportDoc
     End Property
 
     Private Function CleanStringForSelection(ByVal Source As String) As String
-        Dim tmp As String = CleanDateFormat(Source)
         ' Single quotes become double quotes only after the dates are converted, because the date
         ' markers are found by their single quotes.
-        Return tmp.Replace("'", """")
+        Return CleanDateFormat(Source).Replace("'", """")
     End Function
 
     ''' <summary>

@@ -87,8 +87,6 @@ Friend Class frmItemList
 
     cmdOK.Text = MyTranslator.GetGlobalMessage(EGGUIDglobalMessages.EGUOK)
     cmdCancel.Text = MyTranslator.GetGlobalMessage(EGGUIDglobalMessages.EGUCancel)
-
-    MyTranslator = Nothing
   End Sub
 
   Private Sub myListBox_DoubleClick(ByVal sender As Object, ByVal e As EventArgs) Handles myListBox.DoubleClick

@@ -68,37 +68,29 @@ Public Class frmLogViewer
   ''' other name returns empty and the folder is left out of the list.
   ''' </summary>
   Private Function formatDateFromDirName(ByVal DirName As String) As String
-    Dim result As String
     If DirName.Length <> 14 Then
-      result = String.Empty
-      Return result
+      Return String.Empty
     End If
     Dim intYear, intMonth, intDay, intHour, intMinute As Integer
     If Int32.TryParse(DirName.Substring(0, 4), intYear) = False Then
-      result = String.Empty
-      Return result
+      Return String.Empty
     End If
     If Int32.TryParse(DirName.Substring(4, 2), intMonth) = False Then
-      result = String.Empty
-      Return result
+      Return String.Empty
     End If
     If Int32.TryParse(DirName.Substring(6, 2), intDay) = False Then
-      result = String.Empty
-      Return result
+      Return String.Empty
     End If
     If Int32.TryParse(DirName.Substring(8, 2), intHour) = False Then
-      result = String.Empty
-      Return result
+      Return String.Empty
     End If
     If Int32.TryParse(DirName.Substring(10, 2), intMinute) = False Then
-      result = String.Empty
-      Return result
+      Return String.Empty
     End If
     Dim dt As New DateTime(intYear, intMonth, intDay, intHour, intMinute, 0)
     ' The "G" format follows the current culture, so the label text varies by machine while Code
     ' keeps the raw folder name.
-    result = dt.ToString("G")
-    Return result
+    Return dt.ToString("G")
   End Function
 
 
@@ -150,8 +142,7 @@ Public Class frmLogViewer
     If Not String.IsNullOrEmpty(currentFile) Then
       ' Read errors are ignored and the text box keeps its current content.
       Try
-        Dim displayedText As String = My.Computer.FileSystem.ReadAllText(currentFile)
-        Me.txtLog.Text = displayedText
+        Me.txtLog.Text = My.Computer.FileSystem.ReadAllText(currentFile)
       Catch ex As Exception
 
       End Try

@@ -203,7 +203,7 @@ Friend Class frmReportViewer
         ' While NbPages is still 0, which is only during the load pass, any page from 1 up is
         ' accepted so the last page can be recorded.
         If ((e.NewPageNumber >= 1) And ((e.NewPageNumber <= NbPages) Or (NbPages = 0))) Then
-            CurrentPage = CType(e.NewPageNumber, Integer)
+            CurrentPage = e.NewPageNumber
             RefreshCurrentPageNumber()
         End If
     End Sub

@@ -58,7 +58,7 @@ Partial Friend Class frmSplash
 
         'Logo de la société
         On Error Resume Next
-        Me.picCompany.Image = System.Drawing.Image.FromFile((GB.G7Path & "\Picture\TorvozoLogo.gif"))
+        Me.picCompany.Image = System.Drawing.Image.FromFile(GB.G7Path & "\Picture\TorvozoLogo.gif")
         On Error GoTo 0
 
         Me.lblCopyright.Text = GPLApplication.GetProtectionLaw()
