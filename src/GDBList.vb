@@ -46,17 +46,17 @@ Public Class GDBList
 
     Private Sub FillDataTable()
 
-        Dim O As OdbcDataAdapter
+        Dim adapter As OdbcDataAdapter
 
         ' The connection string is rebuilt on every fill from the current GB user name and
         ' password.
-        O = New OdbcDataAdapter(query, "DSN=" & dsnName & ";UID=" & GB.UserName & ";PWD=" & GB.Password)
+        adapter = New OdbcDataAdapter(query, "DSN=" & dsnName & ";UID=" & GB.UserName & ";PWD=" & GB.Password)
 
         dt = New DataTable
         Try
-            O.Fill(dt)
+            adapter.Fill(dt)
         Finally
-            O.Dispose()
+            adapter.Dispose()
         End Try
 
     End Sub

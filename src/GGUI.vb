@@ -539,13 +539,13 @@ Public Class GGUI
 
     Public Shared ReadOnly Property FolderBrowserDialogMyNetworkPlaces() As FolderBrowserDialog
         Get
-            Dim tmpForm As New FolderBrowserDialog()
+            Dim fb As New FolderBrowserDialog()
 
             ' This writes the private rootFolder field directly and bypasses the RootFolder
             ' setter. It depends on that field name: if it is absent, GetField returns Nothing and
             ' SetValue throws. Each Get returns a new dialog that the caller owns.
-            tmpForm.GetType().GetField("rootFolder", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(tmpForm, CType(18, Environment.SpecialFolder))
-            Return tmpForm
+            fb.GetType().GetField("rootFolder", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(fb, CType(18, Environment.SpecialFolder))
+            Return fb
         End Get
     End Property
 

@@ -88,12 +88,12 @@ Public Class GShortcut
             Return True
         End If
         Dim subFolder = IO.Path.Combine(mainFolder, GGlobal.GUII.MMessage.FindMessage(GGlobal.EMessageFile._GUIMessage, GDeclaration.EGUISubFolder.Tools))
-        Dim shorcuts As New List(Of Shortcut)
+        Dim shortcuts As New List(Of Shortcut)
         ' Both lists are removed whatever the setup type and bCreate, so shortcuts made under
         ' an earlier configuration also go.
-        shorcuts.AddRange(GetShortcutsExeCentral(GBasic.GGBasic.IsNewCashDesk))
-        shorcuts.AddRange(GetShortcutsExeCashDesk(GBasic.GGBasic.IsNewCashDesk))
-        For Each item In shorcuts
+        shortcuts.AddRange(GetShortcutsExeCentral(GBasic.GGBasic.IsNewCashDesk))
+        shortcuts.AddRange(GetShortcutsExeCashDesk(GBasic.GGBasic.IsNewCashDesk))
+        For Each item In shortcuts
             Try
                 ' A missing .lnk in an existing folder is not an error for File.Delete, so
                 ' entries never created pass.
@@ -157,7 +157,7 @@ Public Class GShortcut
     ''' <summary>
     ''' filePath records which folder was being created so the error report names it.
     ''' </summary>
-    Private Shared Function CreateShorcuts(mainFolder As String, bCentral As Boolean) As Boolean
+    Private Shared Function CreateShortcuts(mainFolder As String, bCentral As Boolean) As Boolean
         Dim subFolder = IO.Path.Combine(mainFolder, GGlobal.GUII.MMessage.FindMessage(GGlobal.EMessageFile._GUIMessage, GDeclaration.EGUISubFolder.Tools))
         Dim filePath = ""
         Try
@@ -276,11 +276,11 @@ Public Class GShortcut
         Dim subFolder = IO.Path.Combine(UpgradeSupport.GBasicGBGlobal_definst.GB.FSystem.SysSpecialFolder.GetProgramsCommon(False), UpgradeSupport.GGPLApplication_definst.GetProductName)
 
         Dim bCentral = IsCentral()
-        Dim bDesktop = CreateShorcuts(Folder, bCentral)
+        Dim bDesktop = CreateShortcuts(Folder, bCentral)
         If Not bDesktop Then
             Return False
         Else
-            Dim bStart = CreateShorcuts(subFolder, bCentral)
+            Dim bStart = CreateShortcuts(subFolder, bCentral)
             If Not bStart Then
                 Return False
             End If

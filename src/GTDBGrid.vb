@@ -158,14 +158,14 @@ Public Class GTDBGrid
             Exit Sub
         End If
 
-        Dim db As New OdbcDataAdapter(mvarReq, "DSN=" + DataConnection + ";UID=" + UpgradeSupport.GBasicGBGlobal_definst.GB.UserName + ";PWD=" + UpgradeSupport.GBasicGBGlobal_definst.GB.Password)
+        Dim adapter As New OdbcDataAdapter(mvarReq, "DSN=" + DataConnection + ";UID=" + UpgradeSupport.GBasicGBGlobal_definst.GB.UserName + ";PWD=" + UpgradeSupport.GBasicGBGlobal_definst.GB.Password)
         ' 0 means the query waits without a time limit.
-        db.SelectCommand.CommandTimeout = 0
+        adapter.SelectCommand.CommandTimeout = 0
 
 
         dt.Clear()
-        db.Fill(dt)
-        db.Dispose()
+        adapter.Fill(dt)
+        adapter.Dispose()
         If bResetGrid Then
             List.DataSource = dt 'here is the fill of the list
         Else

@@ -92,21 +92,21 @@ Public Class GReportDoc
             Dim temp As String = Value.Substring(Value.IndexOf("="c) + 1)
             Dim source As String = temp.Remove(temp.IndexOf(";"c))
             temp = temp.Substring(temp.IndexOf("="c) + 1)
-            Dim db As String = temp.Remove(temp.IndexOf(";"c))
+            Dim user As String = temp.Remove(temp.IndexOf(";"c))
             temp = temp.Substring(temp.IndexOf("="c) + 1)
             Dim pwd As String = temp
             If pwd.IndexOf(";"c) > 0 Then
                 pwd = pwd.Remove(pwd.IndexOf(";"c))
             End If
-            Dim dbtest As String = source
+            Dim database As String = source
             Dim dsn As GBasic.GDsn = GBasic.GDsn.GetDSN(source)
             If dsn.Type = GBasic.GDeclaration.EDBDriverType.dbSQLServer Then
-                dbtest = dsn.SQLDatabase
+                database = dsn.SQLDatabase
             End If
 
             ' The second value goes into the user position. Database is the source name, unless
             ' the DSN is SQL Server, in which case the DSN's SQL database is used.
-            CurrentConnexion = New ReportConnector(source, dbtest, db, pwd)
+            CurrentConnexion = New ReportConnector(source, database, user, pwd)
             ' Stores this connexion for the current subreport
             If ReportName = String.Empty Then
                 Connectors.Add(MAINREPORT, CurrentConnexion)

@@ -67,7 +67,7 @@ Friend Class frmReportViewer
     End Function
 
 
-    Private Sub CrystalReportViewer1_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles CrystalViewer.Load
+    Private Sub CrystalViewer_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles CrystalViewer.Load
 
         ' The mail button needs MailParams, because its handler reads the attachment name from it.
         If MailParams Is Nothing Then
@@ -93,9 +93,9 @@ Friend Class frmReportViewer
                 ' Values beyond the report's own parameter count are skipped.
                 If CrystalViewer.ParameterFieldInfo.Count > index Then
                     Dim paramField As CrystalDecisions.Shared.ParameterField = CrystalViewer.ParameterFieldInfo.Item(index)
-                    Dim descrete As New CrystalDecisions.Shared.ParameterDiscreteValue
-                    descrete.Value = parameters.Item(index)
-                    paramField.CurrentValues.Add(descrete)
+                    Dim discrete As New CrystalDecisions.Shared.ParameterDiscreteValue
+                    discrete.Value = parameters.Item(index)
+                    paramField.CurrentValues.Add(discrete)
                 End If
             Next
 
@@ -183,7 +183,7 @@ Friend Class frmReportViewer
         End If
     End Sub
 
-    Private Sub ToolStripButton1_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripButtonFirstPage.Click
+    Private Sub ToolStripButtonFirstPage_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripButtonFirstPage.Click
         CrystalViewer.ShowFirstPage()
     End Sub
 
@@ -233,7 +233,7 @@ Friend Class frmReportViewer
         End If
     End Sub
 
-    Private Sub ToolStripMenuItem1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolStripMenuItemPrint.Click
+    Private Sub ToolStripMenuItemPrint_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolStripMenuItemPrint.Click
         ToolStripButtonPrint.Image = ToolStripMenuItemPrint.Image
         ToolStripButtonPrint.ToolTipText = ToolStripMenuItemPrint.ToolTipText
         _print = True
@@ -249,7 +249,7 @@ Friend Class frmReportViewer
             End Try
         End If
     End Sub
-    Private Sub ToolStripMenuItem10_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolStripMenuItemPrintSettings.Click
+    Private Sub ToolStripMenuItemPrintSettings_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolStripMenuItemPrintSettings.Click
         ToolStripButtonPrint.Image = ToolStripMenuItemPrintSettings.Image
         ToolStripButtonPrint.ToolTipText = ToolStripMenuItemPrintSettings.ToolTipText
 
